@@ -1,0 +1,49 @@
+Imports System.IO
+Imports System.IO.IsolatedStorage
+Namespace FileDirectry
+Public Class Storage
+    Public Sub WrtStorage(ByVal pFileNmae As String, ByVal pValue As String)
+        ' The store is per user and per application domain identity, so another assembly or domain
+        ' sees a different set of files.
+        Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
+
+        ' ファイルサイズを指定しない場合(not reserve space)
+        Dim stream As New IsolatedStorageFileStream(pFileNmae, FileMode.OpenOrCreate, FileAccess.Write, isoFile)
+
+        Dim writer As New StreamWriter(stream)
+        ' Writing starts at offset 0 of the existing file.
+        writer.BaseStream.Seek(0, SeekOrigin.Begin)
+        writer.Write(pValue)
+
+        writer.Close()
+        stream.Close()
+        isoFile.Dispose()
+    End Sub
+    Public Function ReadStorage(ByVal pFileNmae As String) As String
+        Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
+
+        Dim returnVal As String
+        Dim readStr As String = ""
+
+        ' FileMode.Open, so a file that was never written throws instead of returning "".
+        Dim stream As New IsolatedStorageFileStream(pFileNmae, FileMode.Open, FileAccess.Read, isoFile)
+        Dim reader As New StreamReader(stream)
+
+        readStr = reader.ReadToEnd()
+        returnVal = readStr
+
+        reader.Close()
+        stream.Close()
+        isoFile.Dispose()
+
+        Return returnVal
+    End Function
+    Public Sub DeleteStorage(ByVal pFileNmae As String)
+        Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
+        ' Deleting a file that does not exist throws.
+        isoFile.DeleteFile(pFileNmae)
+        isoFile.Dispose()
+    End Sub
+
+End Class
+End Namespace

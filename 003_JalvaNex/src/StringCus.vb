@@ -1,0 +1,3 @@
+Public Class StringCus : Inherits JalvaNex.MyString
+
+End Class
