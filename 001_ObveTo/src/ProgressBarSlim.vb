@@ -15,10 +15,14 @@ Public Class ProgressBarSlim
     Public Enum eStateMove
         Running
         EndStop
+        UpToDown = Running
+        DownToUp = EndStop
     End Enum
     Public Enum eBarColor
         Blue
         Green
+        StepColor = Blue
+        StepColorGreen = Green
     End Enum
     Public Property StateMove() As eStateMove
         Get
