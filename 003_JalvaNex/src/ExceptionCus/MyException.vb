@@ -12,7 +12,7 @@ Public Class MyException
         e = Nothing
     End Sub
 
-    Public Sub New(ByVal message As String, ByVal e As System.Exception)
+    Public Sub New(Optional ByVal message As String = "", Optional ByVal e As System.Exception = Nothing)
         MyBase.New(message, e)
         Dim ex As New MyExceptionUI(message, e)
         ex = Nothing

@@ -22,7 +22,7 @@ Public Class ClassMemberInfo
             ' The output file is named after the assembly, e.g. "Lib.dll" gives
             ' "Lib.dll_ClassInfo.xml".
             mXml.XmlPath = Value & "_ClassInfo.xml"
-            mXml("") = Value
+            mXml.RootName("") = Value
         End Set
     End Property
 

@@ -186,7 +186,7 @@ Public Structure StringTemplate
                     End If
 
                     If SetStr = "" Then
-                        If ReceiveObj.ToString.IndexOf("HisK2Lib.Dao.ListCus") > -1 Then
+                        If ReceiveObj.ToString.IndexOf("JalvaNex.Dao.ListCus") > -1 Then
                             SetStr = SetAttribute_ListClass(eFunc, ReceiveObjName, ReceiveObj)
                         End If
                     End If
