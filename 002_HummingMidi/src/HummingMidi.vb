@@ -1025,7 +1025,7 @@ Public Class HummingMidi
     Public Sub CreateMidiFromCollection()
         Dim lpc As New ListPartCollection.CollectionClass.ListPartCollection
         Dim s As New JalvaNex.Serial.Serialize
-        lpc = s.DeSerialize(Of ListPartCollection.CollectionClass.ListPartCollection)(GetExeAppPath() & "\ListPart.obj", Nothing)
+        lpc = s.DeSerialize(Of ListPartCollection.CollectionClass.ListPartCollection)(GetExeAppPath() & "\ListPart.obj")
         Me._PartList.Clear()
         For idx As Int16 = 0 To lpc.Count - 1
             Dim lc As ListPartCollection.CollectionClass.ListPart = lpc.Item(idx)

@@ -16,7 +16,7 @@ Public Class HummingMidiWrite
 #End Region
 
 
-    Private _Doc As Xml.XmlDocument
+    Private _Doc As System.Xml.XmlDocument
     Private _tempoList As List(Of TempoTag)
     Private _TrackList As List(Of mCommonMIDI.TrackTag)
 
@@ -70,7 +70,7 @@ Public Class HummingMidiWrite
 
         ' Delta times are taken between consecutive parts, so this order becomes the event order
         ' in the file.
-        _PartList.SortCus("SortKey", Dao.eSortType.[Default])
+        _PartList.SortCus("SortKey", Dao.eSortType.ASC)
         track.musicalPart = _PartList
         _TrackList.Add(track)
 

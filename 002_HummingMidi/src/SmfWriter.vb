@@ -306,7 +306,7 @@ Public Class SmfWriter
 
     End Sub
 
-    Private Sub SetCC(ByVal msNote As System.IO.MemoryStream, ByVal pDelta() As Byte, ByVal pCC As JalvaNex.mCommonMIDI.eCC, ByVal pVal As Int16)
+    Private Sub SetCC(ByVal msNote As System.IO.MemoryStream, ByVal pDelta() As Byte, ByVal pCC As mCommonMIDI.eCC, ByVal pVal As Int16)
 
         Dim cc As Short = Int16.Parse(Hex(pCC), Globalization.NumberStyles.HexNumber)
         Dim val2 As Short = Int16.Parse(Hex(pVal), Globalization.NumberStyles.HexNumber)

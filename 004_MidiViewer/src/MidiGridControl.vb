@@ -348,8 +348,7 @@ Public Class MidiGridControl
 
         ' The deserialized collection replaces the empty one created above.
         Me._PartListCollection = oSerializer.DeSerialize(Of ListPartCollection.CollectionClass.ListPartCollection)( _
-            Application.StartupPath & "\ListPart.obj", _
-            Nothing)
+            Application.StartupPath & "\ListPart.obj")
 
         Me.LineTimeHead.Visible = False
         Me.LineTimeBody.Visible = False

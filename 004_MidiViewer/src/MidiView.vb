@@ -99,7 +99,7 @@ Public Class MidiView
         Dim ser As New JalvaNex.Serial.Serialize
         ' Replaces the collection created above. This deserialized object is what MultiThread
         ' passes to the player.
-        _PartListCollection = ser.DeSerialize(Of ListPartCollection.CollectionClass.ListPartCollection)(Application.StartupPath & "\ListPart.obj", Nothing)
+        _PartListCollection = ser.DeSerialize(Of ListPartCollection.CollectionClass.ListPartCollection)(Application.StartupPath & "\ListPart.obj")
 
         '感度スライダー設定
         _TrackBar1.BorderStyle = BorderStyle.Fixed3D
