@@ -1,0 +1,5 @@
+Public Class Smoke
+    <Fact> Public Sub Builds()
+        Assert.True(True)
+    End Sub
+End Class
