@@ -33,3 +33,69 @@ Public Module Helpers
         Return lNotes
     End Function
 End Module
+
+''' <summary>Driving forms as a user does: waiting with the message loop running, answering modal windows.</summary>
+Public Module Ui
+    ''' <summary>Lets the program's timers and messages run for pMs milliseconds.</summary>
+    Public Sub Pump(ByVal pMs As Integer)
+        Dim lEnd As DateTime = DateTime.Now.AddMilliseconds(pMs)
+        Do While DateTime.Now < lEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Runs pAction; the first modal window it opens (a MsgBox or a dialog) is handed to pAnswer.
+    ''' Returns that window's text and message, or Nothing when none opened.
+    ''' </summary>
+    Public Function Answering(ByVal pAnswer As Action(Of Form), ByVal pAction As Action) As String
+        Dim lSeen As String = Nothing
+        Dim lTimer As New Timer With {.Interval = 300}
+        AddHandler lTimer.Tick, Sub()
+                                    Dim lForm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal)
+                                    If lForm Is Nothing Then Return
+                                    lTimer.Stop()
+                                    Dim lMessage = lForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                    lSeen = lForm.Text & "|" & If(lMessage Is Nothing, "", lMessage.GetValue(lForm) & "|") & String.Join("|", AllTexts(lForm))
+                                    pAnswer(lForm)
+                                End Sub
+        lTimer.Start()
+        Try
+            pAction()
+            Pump(400)
+        Finally
+            lTimer.Stop()
+        End Try
+        Return lSeen
+    End Function
+
+    Public Function AllTexts(ByVal pControl As Control) As IEnumerable(Of String)
+        Return pControl.Controls.Cast(Of Control).SelectMany(Function(c) {c.Text}.Concat(AllTexts(c)))
+    End Function
+
+    ''' <summary>Answers a MsgBox or dialog with pResult.</summary>
+    Public Function Reply(ByVal pResult As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = pResult
+    End Function
+
+    ''' <summary>Types pText into a file dialog and presses Enter, as a user does.</summary>
+    Public Function TypeFileName(ByVal pText As String) As Action(Of Form)
+        Return Sub(f) SendKeys.SendWait(pText & "{ENTER}")
+    End Function
+
+    ''' <summary>A private member of the program (a field, or the property of a WithEvents field).</summary>
+    Public Function Member(ByVal pObject As Object, ByVal pName As String) As Object
+        Dim lFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim lProperty = pObject.GetType.GetProperty(pName, lFlags)
+        If lProperty IsNot Nothing Then Return lProperty.GetValue(pObject)
+        Return pObject.GetType.GetField(pName, lFlags).GetValue(pObject)
+    End Function
+
+    ''' <summary>A left click at (pX, pY) on pControl, raised as the control raises it.</summary>
+    Public Sub Click(ByVal pControl As Control, ByVal pX As Integer, ByVal pY As Integer, Optional ByVal pUp As Boolean = True)
+        Dim lArgs As New MouseEventArgs(MouseButtons.Left, 1, pX, pY, 0)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pControl, {lArgs})
+        If pUp Then GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pControl, {lArgs})
+    End Sub
+End Module

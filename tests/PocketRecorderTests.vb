@@ -1,0 +1,216 @@
+Imports PocketRecorder
+
+''' <summary>The program's jobs, through fMain's default instance as the program starts it.</summary>
+Public Class PocketRecorderTests
+    Private Shared _StaleTempFilesCleared As Boolean
+    Private ReadOnly _Main As fMain = PocketRecorder.My.MyProject.Forms.fMain
+    Private ReadOnly _TempWav As String = Path.Combine(StartupPath, "~temp.wav")
+    Private ReadOnly _Mic As String = MakeWav(Path.Combine(StartupPath, "mic.wav"), 22050, 16, 1, 440, 1.5, 330, 1.5)
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("WINMM_MIC_WAV", _Mic)
+        If Not _Main.Visible Then
+            File.WriteAllText(_TempWav, "stale")
+            _Main.Show()
+            _StaleTempFilesCleared = Not File.Exists(_TempWav)
+        End If
+        ' Each job starts from no data, as after New.
+        If _Main.btnStop.Enabled Then _Main.btnStop.PerformClick()
+        If _Main.btnNew.Enabled Then Answering(Reply(DialogResult.OK), Sub() _Main.btnNew.PerformClick())
+        Pump(50)
+    End Sub
+
+    Private Sub Record(ByVal pMs As Integer)
+        _Main.btnRec.PerformClick()
+        Pump(pMs)
+        _Main.btnStop.PerformClick()
+    End Sub
+
+    Private ReadOnly Property Player As WMPLib.WindowsMediaPlayer
+        Get
+            Return CType(Member(_Main, "_mediaPlayer"), WMPLib.WindowsMediaPlayer)
+        End Get
+    End Property
+
+    <Fact> Public Sub StartReadsTheConfigClearsTempFilesAndIsIdle()
+        Assert.True(_StaleTempFilesCleared)
+        Assert.Equal(11025, _Main._Hz)
+        Assert.Equal(3, _Main._FF_RR_Sec)
+        Assert.Equal("Pocket Recorder", _Main.Text)
+        Assert.True(_Main.btnRec.Enabled)
+        Assert.False(_Main.btnPlay.Enabled Or _Main.btnSave.Enabled Or _Main.btnNew.Enabled)
+        Assert.Contains(_Main.btnInit.DropDown.Items.OfType(Of ToolStripControlHost), Function(h) TypeOf h.Control Is InitTab)
+    End Sub
+
+    <Fact> Public Sub RecordAndStopWriteTheMicrophoneToTempWav()
+        _Main.btnRec.PerformClick()
+        Assert.Equal("Recording...", _Main.lblWavName.Text)
+        Assert.True(_Main.btnStop.Enabled And Not _Main.btnPlay.Enabled)
+        Dim lColors As New HashSet(Of Color)
+        For i As Integer = 1 To 22
+            Pump(100)
+            lColors.Add(_Main.lblRecTime.BackColor)
+        Next
+        Assert.Equal("00:00:02", _Main.lblRecTime.Text)
+        Assert.Equal(2, lColors.Count)
+        _Main.btnStop.PerformClick()
+        Dim lBytes As Byte() = File.ReadAllBytes(_TempWav)
+        Assert.Equal(11025, BitConverter.ToInt32(lBytes, 24))
+        Assert.Equal(16, BitConverter.ToInt16(lBytes, 34))
+        Assert.InRange(BitConverter.ToInt32(lBytes, 40) / 22050.0, 2.1, 2.6)
+        Assert.Equal("Pocket Recorder (*)", _Main.Text)
+        Assert.True(_Main.btnPlay.Enabled And _Main.btnSave.Enabled And _Main.btnNew.Enabled And Not _Main.btnRec.Enabled)
+    End Sub
+
+    <Fact> Public Sub RecordTimerStopsTheRecording()
+        _Main.chkTimerOn.Checked = True
+        _Main._RecTimerMinute = 0
+        Try
+            _Main.btnRec.PerformClick()
+            Pump(1300)
+            Assert.False(_Main.btnStop.Enabled)
+            Assert.True(File.Exists(_TempWav))
+        Finally
+            _Main.chkTimerOn.Checked = False
+            _Main._RecTimerMinute = 45
+        End Try
+    End Sub
+
+    <Fact> Public Sub MetronomeAccentsEveryFourthClick()
+        _Main.chkMetoro.Checked = True
+        _Main._Tempo = 300
+        Dim lClicks As New List(Of Long)
+        Try
+            _Main.btnRec.PerformClick()
+            Dim lPlayer As Media.SoundPlayer = Nothing
+            For i As Integer = 1 To 100
+                If mTempoSound.player IsNot lPlayer Then
+                    lPlayer = mTempoSound.player
+                    lClicks.Add(If(ReferenceEquals(lPlayer.Stream, Nothing), 0, lPlayer.Stream.Length))
+                End If
+                Pump(20)
+            Next
+            _Main.btnStop.PerformClick()
+        Finally
+            _Main.chkMetoro.Checked = False
+            _Main._Tempo = 100
+        End Try
+        Assert.InRange(lClicks.Count, 8, 12)
+    End Sub
+
+    <Fact> Public Sub PlayPauseSeekAndStop()
+        Record(3600)
+        _Main.btnPlay.PerformClick()
+        Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
+        Pump(1200)
+        Assert.Equal("00:01 / 00:03", _Main.lblPlayTime.Text)
+        Assert.Equal(1, _Main.ProgressBarSlim1.Value)
+        Click(_Main.ProgressBarSlim1.PicBackBar, _Main.ProgressBarSlim1.Width - 10, 5)
+        Assert.InRange(Player.controls.currentPosition, 3, 3.3)
+        _Main.btnPlay.PerformClick()
+        Assert.Equal(WMPLib.WMPPlayState.wmppsPaused, Player.playState)
+        CType(Member(_Main, "_Slider"), ObveTo.VerticalSlider).Value = 30
+        Assert.Equal(30, Player.settings.volume)
+        _Main.btnStop.PerformClick()
+        Assert.Equal(WMPLib.WMPPlayState.wmppsUndefined, Player.playState)
+        Assert.True(_Main.btnPlay.Enabled)
+        _Main.btnPlay.PerformClick()
+        Pump(3000)
+        Assert.Equal("", _Main.lblPlayTime.Text)
+    End Sub
+
+    <Fact> Public Sub SaveAsWavAndAsMp3()
+        Dim lDir As String = Path.Combine(StartupPath, "saved")
+        Directory.CreateDirectory(lDir)
+        Record(1200)
+        Answering(TypeFileName(Path.Combine(lDir, "a.wav")), Sub() _Main.btnSave.PerformClick())
+        Assert.True(File.Exists(Path.Combine(lDir, "a.wav")))
+        Assert.False(File.Exists(_TempWav))
+        Assert.Equal("Pocket Recorder", _Main.Text)
+        Assert.Equal("a.wav", _Main.lblWavName.Text)
+        _Main.btnNew.PerformClick()
+        Record(1200)
+        Answering(TypeFileName(Path.Combine(lDir, "b.mp3")), Sub() _Main.btnSave.PerformClick())
+        Dim lMp3 As Byte() = File.ReadAllBytes(Path.Combine(lDir, "b.mp3"))
+        Assert.True(lMp3(0) = &HFF OrElse System.Text.Encoding.ASCII.GetString(lMp3, 0, 3) = "ID3")
+    End Sub
+
+    <Fact> Public Sub NewAsksBeforeDiscardingAndOpenLoadsAWav()
+        Record(1200)
+        Dim lPrompt As String = Answering(Reply(DialogResult.Cancel), Sub() _Main.btnNew.PerformClick())
+        Assert.Contains("録音データは保存されていません。", lPrompt)
+        Assert.True(File.Exists(_TempWav))
+        Answering(Reply(DialogResult.OK), Sub() _Main.btnNew.PerformClick())
+        Assert.False(File.Exists(_TempWav))
+        Assert.True(_Main.btnRec.Enabled)
+        Answering(TypeFileName(_Mic), Sub() _Main.btnOpen.PerformClick())
+        Assert.Equal("mic.wav", _Main.lblWavName.Text)
+        Assert.True(_Main.btnPlay.Enabled And Not _Main.btnSave.Enabled)
+    End Sub
+
+    <Fact> Public Sub SettingsAreKeptInTheConfig()
+        Dim lInit As InitTab = CType(Member(_Main, "_InitTab"), InitTab)
+        _Main.btnInit.ShowDropDown()
+        lInit.opt22050hz.Checked = True
+        lInit.txtFF_RR_Sec.Value = 5
+        lInit.btnOK.PerformClick()
+        Dim lConf As New JalvaNex.Xml.XmlIni With {.XmlPath = Path.Combine(StartupPath, "PocketRecorder.Conf")}
+        Assert.Equal("22050", lConf.ReadXml("conf", "Hz"))
+        Assert.Equal("5", lConf.ReadXml("conf", "FF_RR_Sec"))
+        Assert.Equal(22050, _Main._Hz)
+        _Main.btnInit.ShowDropDown()
+        lInit.opt11050hz.Checked = True
+        lInit.txtFF_RR_Sec.Value = 3
+        lInit.btnOK.PerformClick()
+        Assert.Equal("11025", New JalvaNex.Xml.XmlIni With {.XmlPath = lConf.XmlPath}.ReadXml("conf", "Hz"))
+    End Sub
+
+    <Fact> Public Sub ConvertToMidiShowsTheNotesInMidiView()
+        Record(3200)
+        Dim lView As MidiViewer.MidiView = Nothing
+        Answering(Sub(f)
+                      lView = CType(f, MidiViewer.MidiView)
+                      f.Close()
+                  End Sub, Sub() _Main.btnMidiViewer.PerformClick())
+        Assert.NotNull(lView)
+        Assert.Equal(New Integer() {69, 64}, MidiNotes(Path.Combine(StartupPath, "~temp.mid")))
+        Assert.True(_Main.btnMidiViewer.Enabled)
+    End Sub
+
+    <Fact> Public Sub HotkeysPlayPauseSeekAndChangeSpeed()
+        Record(2500)
+        Dim lKey = Sub(pKeys As String)
+                       Process.Start("xdotool", "key " & pKeys).WaitForExit()
+                       Pump(400)
+                   End Sub
+        lKey("shift+F8")
+        Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
+        lKey("ctrl+F9")
+        Assert.Equal(1.1, Player.settings.rate, 3)
+        Pump(500)
+        Assert.EndsWith(" [x1.1]", _Main.Text)
+        lKey("shift+F8")
+        Assert.Equal(WMPLib.WMPPlayState.wmppsPaused, Player.playState)
+        lKey("ctrl+F7")
+        Assert.Equal(1.0, Player.settings.rate, 3)
+        Player.controls.currentPosition = 2
+        lKey("shift+F7")
+        Assert.Equal(0, Player.controls.currentPosition)
+        _Main.btnStop.PerformClick()
+    End Sub
+
+    <Fact> Public Sub AboutShowsTheProgram()
+        Dim lSeen As String = Answering(Sub(f) f.Close(), Sub() _Main.バージョン情報ToolStripMenuItem.PerformClick())
+        Assert.Matches("Version [0-9.]+\|OK", lSeen)
+    End Sub
+
+    <Fact> Public Sub CloseSavesTheConfigAsksAndDeletesTempFiles()
+        Record(1200)
+        _Main.Left = 40
+        Dim lPrompt As String = Answering(Reply(DialogResult.OK), Sub() _Main.Close())
+        Assert.Contains("データを破棄して終了しても良いですか？", lPrompt)
+        Assert.True(_Main.IsDisposed)
+        Assert.False(File.Exists(_TempWav))
+        Assert.Equal("40", New JalvaNex.Xml.XmlIni With {.XmlPath = Path.Combine(StartupPath, "PocketRecorder.Conf")}.ReadXml("conf", "Left"))
+    End Sub
+End Class
