@@ -57,7 +57,7 @@ Public Module Ui
                                     If lForm Is Nothing Then Return
                                     lTimer.Stop()
                                     Dim lMessage = lForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                    lSeen = lForm.Text & "|" & If(lMessage Is Nothing, "", lMessage.GetValue(lForm) & "|") & String.Join("|", AllTexts(lForm))
+                                    lSeen = lForm.Text & "|" & If(lMessage Is Nothing, "", lMessage.GetValue(lForm) & "|") & String.Join("|", AllControls(lForm).Select(Function(c) c.Text))
                                     pAnswer(lForm)
                                 End Sub
         lTimer.Start()
@@ -70,8 +70,8 @@ Public Module Ui
         Return lSeen
     End Function
 
-    Public Function AllTexts(ByVal pControl As Control) As IEnumerable(Of String)
-        Return pControl.Controls.Cast(Of Control).SelectMany(Function(c) {c.Text}.Concat(AllTexts(c)))
+    Public Function AllControls(ByVal pControl As Control) As IEnumerable(Of Control)
+        Return pControl.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
     ''' <summary>Answers a MsgBox or dialog with pResult.</summary>
@@ -79,9 +79,12 @@ Public Module Ui
         Return Sub(f) f.DialogResult = pResult
     End Function
 
-    ''' <summary>Types pText into a file dialog and presses Enter, as a user does.</summary>
+    ''' <summary>Types pText as the file name of a file dialog and clicks its Open / Save button.</summary>
     Public Function TypeFileName(ByVal pText As String) As Action(Of Form)
-        Return Sub(f) SendKeys.SendWait(pText & "{ENTER}")
+        Return Sub(f)
+                   AllControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = pText
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
     End Function
 
     ''' <summary>A private member of the program (a field, or the property of a WithEvents field).</summary>

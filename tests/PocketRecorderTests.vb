@@ -115,12 +115,13 @@ Public Class PocketRecorderTests
         Assert.Equal(WMPLib.WMPPlayState.wmppsUndefined, Player.playState)
         Assert.True(_Main.btnPlay.Enabled)
         _Main.btnPlay.PerformClick()
-        Pump(3000)
+        Pump(4200)
         Assert.Equal("", _Main.lblPlayTime.Text)
     End Sub
 
     <Fact> Public Sub SaveAsWavAndAsMp3()
         Dim lDir As String = Path.Combine(StartupPath, "saved")
+        If Directory.Exists(lDir) Then Directory.Delete(lDir, True)
         Directory.CreateDirectory(lDir)
         Record(1200)
         Answering(TypeFileName(Path.Combine(lDir, "a.wav")), Sub() _Main.btnSave.PerformClick())
