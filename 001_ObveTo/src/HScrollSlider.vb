@@ -150,7 +150,7 @@ Public Class HScrollSlider
         For x = 0 To aBitmap.Width - 1
             For y = 0 To aBitmap.Height - 1
                 Dim aColor As Color = aBitmap.GetPixel(x, y)
-                If aColor <> Color.Transparent Then
+                If aColor.A <> 0 Then
                     Dim newR As Short = aColor.R + g
                     Dim newG As Short = aColor.G + e
                     Dim newB As Short = aColor.B + a

@@ -81,7 +81,7 @@ Public Class VScrollBackBar
     Public Sub SetImageColor()
         Me._img_Bar1 = My.Resources.VBar1
         Me._img_Bar2 = My.Resources.VBar2
-        Me._img_BarLine = My.Resources.HBarLine
+        Me._img_BarLine = My.Resources.VBarLine
 
         Me._img_Bar1_C = My.Resources.VBar1_C
         Me._img_Bar2_C = My.Resources.VBar2_C
