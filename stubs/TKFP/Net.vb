@@ -58,7 +58,7 @@ Namespace Net
             If pLine.StartsWith("Command:") Then
                 RaiseEvent MessageSend(Me, New MessageArgs(pLine.Substring(8).Trim & vbCrLf))
             ElseIf pLine.StartsWith("Response:") Then
-                RaiseEvent MessageReceive(Me, New MessageArgs(pLine.Substring(9).Trim & vbCrLf))
+                RaiseEvent MessageReceive(Me, New MessageArgs(pLine.Substring(9).Replace("Response: ", "").Trim & vbCrLf))
             End If
         End Sub
 
