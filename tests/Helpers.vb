@@ -102,3 +102,11 @@ Public Module Ui
         If pUp Then GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pControl, {lArgs})
     End Sub
 End Module
+
+Public Module StreamExtensions
+    ''' <summary>The byte at pOffset of a resource stream.</summary>
+    <Runtime.CompilerServices.Extension> Public Function ReadAndSkip(ByVal pStream As Stream, ByVal pOffset As Integer) As Integer
+        pStream.Position = pOffset
+        Return pStream.ReadByte
+    End Function
+End Module

@@ -103,6 +103,13 @@ Public Class JalvaNexTests
         End Try
     End Sub
 
+    <Fact> Public Sub DataSetActReportsAServerItCannotReach()
+        Dim lAct As Dao.DataSetAct = Nothing
+        Dim lSeen As String = Answering(Sub(f) f.Close(), Sub() lAct = New Dao.DataSetAct("Data Source=127.0.0.1,1;Connect Timeout=3;User ID=u;Password=p", "Songs"))
+        Assert.True(lAct.IsError)
+        Assert.StartsWith("ErrorMessage|", lSeen)
+    End Sub
+
     <Fact> Public Sub FileHelpersWriteReadAndList()
         Dim f As New FileDirectry.File
         f.WriteFile("a,b", InDir("x.csv"))

@@ -79,14 +79,15 @@ Public Class PocketRecorderTests
     <Fact> Public Sub MetronomeAccentsEveryFourthClick()
         _Main.chkMetoro.Checked = True
         _Main._Tempo = 300
-        Dim lClicks As New List(Of Long)
+        Dim lClicks As New List(Of Boolean)
         Try
             _Main.btnRec.PerformClick()
             Dim lPlayer As Media.SoundPlayer = Nothing
             For i As Integer = 1 To 100
                 If mTempoSound.player IsNot lPlayer Then
                     lPlayer = mTempoSound.player
-                    lClicks.Add(If(ReferenceEquals(lPlayer.Stream, Nothing), 0, lPlayer.Stream.Length))
+                    lPlayer.Stream.Position = 60
+                    lClicks.Add(lPlayer.Stream.ReadByte = PocketRecorder.My.Resources.metoro1.ReadAndSkip(60))
                 End If
                 Pump(20)
             Next
@@ -96,6 +97,7 @@ Public Class PocketRecorderTests
             _Main._Tempo = 100
         End Try
         Assert.InRange(lClicks.Count, 8, 12)
+        Assert.Equal(Enumerable.Range(0, lClicks.Count).Select(Function(i) i Mod 4 = 0), lClicks)
     End Sub
 
     <Fact> Public Sub PlayPauseSeekAndStop()
@@ -194,6 +196,8 @@ Public Class PocketRecorderTests
         Assert.Equal(WMPLib.WMPPlayState.wmppsPaused, Player.playState)
         lKey("ctrl+F7")
         Assert.Equal(1.0, Player.settings.rate, 3)
+        lKey("shift+F9")
+        Assert.Equal(Player.currentMedia.duration, Player.controls.currentPosition, 3)
         Player.controls.currentPosition = 2
         lKey("shift+F7")
         Assert.Equal(0, Player.controls.currentPosition)
