@@ -58,6 +58,9 @@ Public Class PocketRecorderTests
         Assert.Equal(11025, BitConverter.ToInt32(lBytes, 24))
         Assert.Equal(16, BitConverter.ToInt16(lBytes, 34))
         Assert.InRange(BitConverter.ToInt32(lBytes, 40) / 22050.0, 2.1, 2.6)
+        ' The first second is the microphone's 440 Hz tone: 880 sign changes.
+        Dim lSamples = Enumerable.Range(0, 11025).Select(Function(i) BitConverter.ToInt16(lBytes, 44 + i * 2)).ToList
+        Assert.InRange(Enumerable.Range(1, 11024).Count(Function(i) (lSamples(i - 1) < 0) <> (lSamples(i) < 0)), 860, 900)
         Assert.Equal("Pocket Recorder (*)", _Main.Text)
         Assert.True(_Main.btnPlay.Enabled And _Main.btnSave.Enabled And _Main.btnNew.Enabled And Not _Main.btnRec.Enabled)
     End Sub
