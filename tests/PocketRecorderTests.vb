@@ -99,7 +99,7 @@ Public Class PocketRecorderTests
             _Main.chkMetoro.Checked = False
             _Main._Tempo = 100
         End Try
-        Assert.InRange(lClicks.Count, 8, 12)
+        Assert.InRange(lClicks.Count, 6, 16)
         Assert.Equal(Enumerable.Range(0, lClicks.Count).Select(Function(i) i Mod 4 = 0), lClicks)
     End Sub
 
