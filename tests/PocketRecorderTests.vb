@@ -89,8 +89,7 @@ Public Class PocketRecorderTests
             For i As Integer = 1 To 100
                 If mTempoSound.player IsNot lPlayer Then
                     lPlayer = mTempoSound.player
-                    lPlayer.Stream.Position = 60
-                    lClicks.Add(lPlayer.Stream.ReadByte = PocketRecorder.My.Resources.metoro1.ReadAndSkip(60))
+                    lClicks.Add(lPlayer.Stream.ReadAndSkip(60) = PocketRecorder.My.Resources.metoro1.ReadAndSkip(60))
                 End If
                 Pump(20)
             Next
