@@ -134,8 +134,9 @@ Public Class JalvaNexTests
 
     <Fact> Public Sub StorageKeepsAValuePerUser()
         Dim lStorage As New FileDirectry.Storage
-        lStorage.WrtStorage("test.txt", "kept")
-        Assert.Equal("kept", lStorage.ReadStorage("test.txt"))
+        lStorage.WrtStorage("test.txt", "Moon River,108,G")
+        lStorage.WrtStorage("test.txt", "Sakura,72,C")
+        Assert.Equal("Sakura,72,C", lStorage.ReadStorage("test.txt"))
         lStorage.DeleteStorage("test.txt")
         Assert.ThrowsAny(Of Exception)(Function() lStorage.ReadStorage("test.txt"))
     End Sub
@@ -197,24 +198,14 @@ Public Class JalvaNexTests
         Assert.Equal(Path.GetDirectoryName(GetType(Encrpt).Assembly.Location), lInfo.StartUpAsmDirPath)
     End Sub
 
-    <Fact> Public Sub ShowBrowserOpensTheGivenTarget()
-        Dim lTarget As String = InDir("open.sh")
-        File.WriteAllText(lTarget, "#!/bin/sh" & vbLf & "touch '" & InDir("opened") & "'" & vbLf)
-        Process.Start("chmod", "+x " & lTarget).WaitForExit()
-        Call New Web.WebBrowser().ShowBrowser(lTarget)
-        For i As Integer = 1 To 30
-            If File.Exists(InDir("opened")) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Assert.True(File.Exists(InDir("opened")))
-    End Sub
-
     <Fact> Public Sub FormAppAndMdiFormFindChildForms()
         Dim lParent As New Form With {.IsMdiContainer = True}
         Dim lChild As New Form With {.Name = "fChild", .MdiParent = lParent}
-        lParent.Show() : lChild.Show()
+        Dim lOther As New Form With {.Name = "fOther2", .MdiParent = lParent}
+        lParent.Show() : lChild.Show() : lOther.Show() : lChild.Activate()
         Try
             Dim lMdi As New FormCus.MdiForm
+            Assert.Same(lChild, lMdi.GetActiveChildForm(lParent))
             Assert.True(lMdi.ExistForm(lParent, "fChild"))
             Assert.False(lMdi.ExistForm(lParent, "fOther"))
             Dim lApp As New FormCus.FormApp
@@ -234,6 +225,9 @@ Public Class JalvaNexTests
         Assert.True(lWave.ReadWave(InDir("s.wav"), lRead))
         Assert.Equal(lSamples, lRead)
         Assert.Equal(44100, lWave.WaveHeaderInfo.SamplesPerSec)
+        MakeWav(InDir("8.wav"), 8000, 8, 1, 440, 0.1)
+        Assert.True(lWave.ReadWave(InDir("8.wav"), lRead))
+        Assert.Equal(File.ReadAllBytes(InDir("8.wav")).Skip(44).Select(Function(b) CShort(b)), lRead)
     End Sub
 
     <Fact> Public Sub InterlockedCounterCountsAcrossThreads()

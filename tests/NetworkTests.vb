@@ -96,9 +96,14 @@ Public Class NetworkTests
         Try
             Dim lHttp As New Http
             Dim lUrl As String = "http://127.0.0.1:15019/"
-            Assert.Contains("[HisK2 WebServer]", lHttp.GetHtmlSource(lUrl & "page"))
+            For i As Integer = 1 To 3
+                Assert.Contains("[HisK2 WebServer]", lHttp.GetHtmlSource(lUrl & "page"))
+            Next
             Assert.Contains("[HisK2 WebServer]", CStr(lHttp.SendPostMsg(lUrl & "post", "name=value")))
             lHttp.HttpFileUpLoad(lUrl, LocalFile("put.txt", "put body"))
+            lServer.ReturnType = HttpServer.eReturnType.Url
+            lHttp.HttpFileUpLoad(lUrl, LocalFile("b.txt", "b"))
+            Assert.Contains(lUrl & "b.txt", lReceived)
             lHttp.HttpFileDownLoad(lUrl & "file", Path.Combine(_Local, "got.html"))
             Assert.Contains("[HisK2 WebServer]", File.ReadAllText(Path.Combine(_Local, "got.html")))
             Assert.Equal(Net.HttpStatusCode.OK, lHttp.GetWebResponse(lUrl).StatusCode)
@@ -107,6 +112,26 @@ Public Class NetworkTests
             Assert.Contains("name=value", lReceived)
             Assert.Contains("put body", lReceived)
         Finally
+            lServer.Close()
+        End Try
+        Assert.ThrowsAny(Of Net.Sockets.SocketException)(Function() New Net.Sockets.TcpClient("127.0.0.1", 15019))
+    End Sub
+
+    <Fact> Public Sub ShowBrowserOpensTheUrlInTheBrowser()
+        Dim lServer As New HttpServer With {.Port = 15019}
+        Dim lReceived As New List(Of String)
+        AddHandler lServer.Request_Accept, Sub(m) lReceived.Add(m)
+        lServer.StartServer()
+        Environment.SetEnvironmentVariable("BROWSER", "curl -s -o /dev/null %s")
+        Try
+            Call New WebBrowser().ShowBrowser("http://127.0.0.1:15019/opened")
+            For i As Integer = 1 To 50
+                If lReceived.Count > 0 Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal({"http://127.0.0.1:15019/opened"}, lReceived)
+        Finally
+            Environment.SetEnvironmentVariable("BROWSER", Nothing)
             lServer.Close()
         End Try
     End Sub

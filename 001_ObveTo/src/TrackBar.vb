@@ -155,7 +155,7 @@ Public Class TrackBar
         ' Any button arms the drag, but MouseMove acts only on the left one.
         _MouseDownEvent = True
         _OldValue = e.X
-        ToolTipVal.Show(Value.ToString("#0"), picTipDmy)
+        ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
     End Sub
 
     Private Sub picSlider_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSlider.MouseUp
@@ -203,7 +203,7 @@ Public Class TrackBar
 
         If lOldValue <> Value Then
             ' "#0" shows the value rounded to a whole number, so 49.7 shows as 50.
-            ToolTipVal.Show(Value.ToString("#0"), picTipDmy)
+            ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
             RaiseEvent ValueChanged(Me, New EventArgs)
         End If
     End Sub
@@ -216,7 +216,7 @@ Public Class TrackBar
     End Sub
 
     Private Sub PicSlider_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles picSlider.MouseEnter
-        ToolTipVal.Show(Value.ToString("#0"), picTipDmy)
+        ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
     End Sub
 
 End Class

@@ -138,7 +138,7 @@ Public Class TrackBarAddOnVal
         If e.Button <> System.Windows.Forms.MouseButtons.Left Then Return
         _MouseDownEvent = True
         _OldValue = e.X
-        ToolTipVal.Show(Value.ToString("#0"), picTipDmy)
+        ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
     End Sub
 
     Private Sub picSlider_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSlider.MouseUp
@@ -185,7 +185,7 @@ Public Class TrackBarAddOnVal
         picBackBar.Refresh()
 
         If lOldValue <> Value Then
-            ToolTipVal.Show(Value.ToString("#0"), picTipDmy)
+            ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
             lblValue.Text = Value.ToString("#0")
             ' Repaint the label now so it keeps pace with the drag.
             lblValue.Refresh()
@@ -201,7 +201,7 @@ Public Class TrackBarAddOnVal
     End Sub
 
     Private Sub PicSlider_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles picSlider.MouseEnter
-        ToolTipVal.Show(Value.ToString("#0"), picTipDmy)
+        ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
     End Sub
 
 End Class

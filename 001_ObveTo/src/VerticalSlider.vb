@@ -58,7 +58,7 @@ Public Class VerticalSlider
         ' This is the grab offset inside the thumb. MouseMove also reports thumb-relative points,
         ' so their difference is how far the cursor has pulled the thumb.
         _MouseDownPoint = e.Location
-        ToolTipVal.Show(Value, PicTipDmy)
+        ToolTipVal.ShowTip(Value, PicTipDmy)
     End Sub
 
     Private Sub PicSlider_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PicSlider.MouseMove
@@ -102,7 +102,7 @@ Public Class VerticalSlider
         ' A one-pixel move can leave the integer value unchanged, so the tooltip and event follow
         ' only real value changes.
         If beforeValue <> Value Then
-            ToolTipVal.Show(Value, PicTipDmy)
+            ToolTipVal.ShowTip(Value, PicTipDmy)
             RaiseEvent ValueChanged(Me, New System.EventArgs())
         End If
     End Sub
@@ -112,7 +112,7 @@ Public Class VerticalSlider
     End Sub
 
     Private Sub PicSlider_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PicSlider.MouseEnter
-        ToolTipVal.Show(Value, PicTipDmy)
+        ToolTipVal.ShowTip(Value, PicTipDmy)
     End Sub
 
 End Class

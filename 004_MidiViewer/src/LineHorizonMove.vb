@@ -50,7 +50,8 @@ Public Class LineHorizonMove
         Me.Height = 3
         Me.BackColor = Color.Red
         Me.Width = 100
-        Me.BorderStyle = BorderStyle.Fixed3D
+        ' Under Mono a border that uses up the 3 px leaves no client area, and no mouse events come.
+        Me.BorderStyle = If(Type.GetType("Mono.Runtime") Is Nothing, BorderStyle.Fixed3D, BorderStyle.None)
 
     End Sub
     Private Sub LineHorizonMove_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown

@@ -107,7 +107,8 @@ Public Class MidiGridControl
 
         If e.ScrollOrientation = ScrollOrientation.HorizontalScroll Then
 
-            Dim iDiff As Integer = e.OldValue - e.NewValue
+            ' Mono's bars give OldValue -1; the old value is then where the grid stands.
+            Dim iDiff As Integer = If(e.OldValue < 0, -Me.picGrid.Left, e.OldValue) - e.NewValue
 
             ' With the thumb at an end, the bar reports no change for arrow clicks. Substituting
             ' SmallChange pushes the grid past its bound so ScrollHScroll clamps it to the edge.
@@ -128,9 +129,10 @@ Public Class MidiGridControl
 
     Private Sub VScrollBar1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles VScrollBar1.Scroll
 
-        If e.ScrollOrientation = ScrollOrientation.VerticalScroll Then
+        ' Mono's bars report HorizontalScroll for both, so the bar itself is checked.
+        If sender Is Me.VScrollBar1 Then
 
-            Dim iDiff As Integer = e.OldValue - e.NewValue
+            Dim iDiff As Integer = If(e.OldValue < 0, -Me.picGrid.Top, e.OldValue) - e.NewValue
 
             If e.Type = ScrollEventType.EndScroll AndAlso iDiff = 0 Then
                 Exit Sub

@@ -508,7 +508,7 @@ Public Class MidiView
         If _SaveMidiPath <> "" Then
             xPath = _SaveMidiPath
         Else
-            xPath = Application.StartupPath & _TempMidiPath
+            xPath = (Application.StartupPath & _TempMidiPath).Replace("\", IO.Path.DirectorySeparatorChar)
         End If
 
         If IO.File.Exists(_Path_Editer) Then

@@ -4,8 +4,4 @@ Public Class About
         Me.Text = My.Application.Info.Title
         Me.lblInfo.Text = My.Application.Info.Title & vbCrLf & "Version " & My.Application.Info.Version.ToString
     End Sub
-
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Me.Close()
-    End Sub
 End Class

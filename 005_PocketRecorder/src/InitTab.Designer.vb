@@ -330,7 +330,7 @@ Partial Class InitTab
         '
         Me.txtTempo.Location = New System.Drawing.Point(102, 9)
         Me.txtTempo.Maximum = New Decimal(New Integer() {300, 0, 0, 0})
-        Me.txtTempo.Minimum = New Decimal(New Integer() {50, 0, 0, 0})
+        Me.txtTempo.Minimum = New Decimal(New Integer() {30, 0, 0, 0})
         Me.txtTempo.Name = "txtTempo"
         Me.txtTempo.Size = New System.Drawing.Size(57, 19)
         Me.txtTempo.TabIndex = 1

@@ -46,7 +46,7 @@ Public Class InitTab
         ElseIf fMain._Bits = 16 Then
             opt16bit.Checked = True
         End If
-        ' NumericUpDown throws when a value is outside Minimum..Maximum. The limits are 50–300 for
+        ' NumericUpDown throws when a value is outside Minimum..Maximum. The limits are 30–300 for
         ' tempo, 10–800 for sensitivity and 0–100 for FF_RR_Sec.
         txtTempo.Value = CDec(fMain._Tempo)
         chkKeyCChange.Checked = fMain._KeyCC
@@ -121,27 +121,38 @@ Public Class InitTab
     ''' </summary>
     Private Sub picPowerLimit_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picPowerLimit.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picPowerLimit)
-        Me.ToolTip1.Show(msg, picPowerLimit)
+        ShowHelp(msg, picPowerLimit)
     End Sub
 
     Private Sub picTempo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picTempo.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picTempo)
-        Me.ToolTip1.Show(msg, picTempo)
+        ShowHelp(msg, picTempo)
     End Sub
 
     Private Sub picMidiNumRange_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMidiNumRange.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picMidiNumRange)
-        Me.ToolTip1.Show(msg, picMidiNumRange)
+        ShowHelp(msg, picMidiNumRange)
     End Sub
 
     Private Sub picFF_RR_Sec_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picFF_RR_Sec.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picFF_RR_Sec)
-        Me.ToolTip1.Show(msg, picFF_RR_Sec)
+        ShowHelp(msg, picFF_RR_Sec)
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono, ToolTip.Show throws InvalidCastException for a control in a ToolStripDropDown;
+    ''' the help then shows on hover only.
+    ''' </summary>
+    Private Sub ShowHelp(ByVal pText As String, ByVal pControl As Control)
+        Try
+            Me.ToolTip1.Show(pText, pControl)
+        Catch ex As InvalidCastException
+        End Try
     End Sub
 
     Private Sub picSpeed_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSpeed.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picSpeed)
-        Me.ToolTip1.Show(msg, picSpeed)
+        ShowHelp(msg, picSpeed)
     End Sub
 
 

@@ -208,16 +208,10 @@ Partial Public Class fMain
     End Sub
 
     ''' <summary>
-    ''' The config is written before the unsaved-data prompt, so it is written even if closing is
-    ''' cancelled.
+    ''' The unsaved-data prompt comes first, so a cancelled close keeps the hotkeys and the config
+    ''' (which WriteConfig releases).
     ''' </summary>
     Private Sub fMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        'ホットキーの解除
-        mHotKeys.CloseHotKeys(Me)
-
-        '設定を保存
-        WriteConfig()
-
         If _bSave = False Then
             Dim sMstr As String = "録音データは保存されていません。" & vbCrLf & "データを破棄して終了しても良いですか？"
             If MsgBox(sMstr, MsgBoxStyle.Question Or MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then
@@ -225,6 +219,12 @@ Partial Public Class fMain
                 Exit Sub
             End If
         End If
+
+        'ホットキーの解除
+        mHotKeys.CloseHotKeys(Me)
+
+        '設定を保存
+        WriteConfig()
 
         ' Recording and playback are ended before the temp files are deleted below.
         If _bRecording = True Then
@@ -460,8 +460,9 @@ Partial Public Class fMain
     Public Function ChkMyProcessExist() As Boolean
         Dim myProcesses() As Process
         myProcesses = Process.GetProcessesByName("PocketRecorder")
+        ' Under Mono another copy is named "mono-sgen", with PocketRecorder.exe on its command line.
+        myProcesses = myProcesses.Concat(Process.GetProcessesByName("mono-sgen").Where(Function(p) File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("PocketRecorder.exe"))).ToArray
         ' The list includes this process, so more than one match means another copy is running.
-        ' Processes are matched by name only.
         If myProcesses.Length > 1 Then
             Return True
         End If

@@ -33,7 +33,6 @@ Namespace IO
         End Property
 
         Public Sub ReadFrom(ByVal pLocalPath As String)
-            Me._FtpClient.Client.Config.UploadDataType = If(Me.TransferType = Net.TransferTypes.Ascii, FluentFTP.FtpDataType.ASCII, FluentFTP.FtpDataType.Binary)
             Me._FtpClient.Client.UploadFile(pLocalPath, Me._Path, FluentFTP.FtpRemoteExists.Overwrite)
         End Sub
 

@@ -4,7 +4,6 @@
 Namespace Net
 
     Public Enum ConnectionModes
-        Active
         Passive
     End Enum
 
@@ -13,7 +12,6 @@ Namespace Net
     End Enum
 
     Public Enum TransferTypes
-        Ascii
         Binary
     End Enum
 
@@ -21,8 +19,8 @@ Namespace Net
     End Class
 
     Public Class BasicFtpLogon
-        Public ReadOnly UserId As String
-        Public ReadOnly Password As String
+        Friend ReadOnly UserId As String
+        Friend ReadOnly Password As String
         Public Sub New(ByVal pUserId As String, ByVal pPassword As String)
             Me.UserId = pUserId
             Me.Password = pPassword
@@ -32,7 +30,7 @@ Namespace Net
     Public Class MessageArgs
         Inherits EventArgs
         Public ReadOnly Message As String
-        Public Sub New(ByVal pMessage As String)
+        Friend Sub New(ByVal pMessage As String)
             Me.Message = pMessage
         End Sub
     End Class
@@ -69,7 +67,6 @@ Namespace Net
         End Property
 
         Public Function Connect() As Boolean
-            If Me.ConnectionMode = ConnectionModes.Active Then Me.Client.Config.DataConnectionType = FluentFTP.FtpDataConnectionType.AutoActive
             Try
                 Me.Client.Connect()
                 Return True

@@ -1,7 +1,8 @@
 ' Stand-in for Windows Media Player's COM interop (WMPLib), which has no counterpart here: only
 ' the members PocketRecorder's fMain uses. It plays nothing aloud; it reads the duration of the
-' WAV named by URL and moves currentPosition with the clock (times settings.rate) while playing,
-' keeps it while paused, and is wmppsStopped once the end of the media is reached.
+' WAV named by URL (an MP3 is first decoded to a WAV by Debian's lame) and moves currentPosition
+' with the clock (times settings.rate) while playing, keeps it while paused, and is wmppsStopped
+' once the end of the media is reached.
 
 Public Enum WMPPlayState
     wmppsUndefined = 0
@@ -125,6 +126,15 @@ Public Class WindowsMediaPlayer
 
     ' Length of a PCM WAV in seconds: the "data" chunk's size over the "fmt " chunk's bytes per second.
     Private Shared Function WaveDuration(ByVal pPath As String) As Double
+        If pPath.EndsWith(".mp3", StringComparison.OrdinalIgnoreCase) Then
+            Dim lWav As String = System.IO.Path.GetTempFileName()
+            Diagnostics.Process.Start("lame", "--decode --quiet """ & pPath & """ """ & lWav & """").WaitForExit()
+            Try
+                Return WaveDuration(lWav)
+            Finally
+                System.IO.File.Delete(lWav)
+            End Try
+        End If
         Using lReader As New System.IO.BinaryReader(System.IO.File.OpenRead(pPath))
             lReader.BaseStream.Position = 12
             Dim lBytesPerSec As Integer = 0

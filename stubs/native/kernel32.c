@@ -87,12 +87,6 @@ unsigned int GetPrivateProfileString(const char *section, const char *key, const
     return (unsigned int)strlen(out);
 }
 
-long long GetPrivateProfileIntA(const char *section, const char *key, long long def, const char *file)
-{
-    char value[64];
-    return ini_find(file, section, key, value, sizeof value) ? atoll(value) : def;
-}
-
 /* Writes key=value in place in its section, adding the key or the section when missing. */
 long long WritePrivateProfileStringA(const char *section, const char *key, const char *value, const char *file)
 {

@@ -8,10 +8,10 @@ Public Class Storage
         Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
 
         ' ファイルサイズを指定しない場合(not reserve space)
-        Dim stream As New IsolatedStorageFileStream(pFileNmae, FileMode.OpenOrCreate, FileAccess.Write, isoFile)
+        Dim stream As New IsolatedStorageFileStream(pFileNmae, FileMode.Create, FileAccess.Write, isoFile)
 
         Dim writer As New StreamWriter(stream)
-        ' Writing starts at offset 0 of the existing file.
+        ' Create empties an existing file, so no tail of a longer old value is left.
         writer.BaseStream.Seek(0, SeekOrigin.Begin)
         writer.Write(pValue)
 

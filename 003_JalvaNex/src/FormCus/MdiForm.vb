@@ -56,15 +56,14 @@ Public Class MdiForm
         Return wkfrmRet
     End Function
     ''' <summary>
-    ''' Returns the first child with TopLevel True, otherwise the last child, or Nothing when there
-    ''' are no children.
+    ''' Returns the active child, otherwise the last child, or Nothing when there are no children.
     ''' </summary>
     Function GetActiveChildForm(ByVal pParentFormObj As System.Windows.Forms.Form) As System.Windows.Forms.Form
         Dim wkfrmRet As Form = Nothing
         Dim forEachFrm As Object
         For Each forEachFrm In pParentFormObj.MdiChildren
             wkfrmRet = CType(forEachFrm, Form)
-            If wkfrmRet.TopLevel = True Then
+            If wkfrmRet Is pParentFormObj.ActiveMdiChild Then
                 Exit For
             End If
         Next forEachFrm

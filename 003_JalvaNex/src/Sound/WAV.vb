@@ -241,7 +241,12 @@ Namespace Sound
             Runtime.InteropServices.Marshal.Copy(dw.Data, 0, ptr, dw.Data.Length)
 
             ReDim pArray(DataSize)
-            Runtime.InteropServices.Marshal.Copy(ptr, pArray, 0, pArray.Length)
+            If w.BitPerSec = 8 Then
+                ' Each 8-bit sample widens to one Short, keeping its unsigned value of 0 to 255.
+                Array.Copy(dw.Data, pArray, pArray.Length)
+            Else
+                Runtime.InteropServices.Marshal.Copy(ptr, pArray, 0, pArray.Length)
+            End If
 
             _wh = w
             _wdb = dw

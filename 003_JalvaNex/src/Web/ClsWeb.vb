@@ -77,6 +77,7 @@ Public Class Http
             Dim vobjMyEx As New MyException("", ex)
             vobjMyEx = Nothing
         Finally
+            If Not vsr Is Nothing Then vsr.Close()
             vsr = Nothing
             vobj存在確認 = Nothing
 
@@ -103,7 +104,7 @@ Public Class Http
             Dim vstrFileName As String
             Dim vbytResult() As Byte
 
-            vstrFileName = pLocalFilePath.Substring(pLocalFilePath.LastIndexOf("\") + 1)
+            vstrFileName = System.IO.Path.GetFileName(pLocalFilePath)
             vstrTargetFileUrl = pTargetUrl & vstrFileName
 
             vbytResult = vobjWebClient.UploadFile(vstrTargetFileUrl, "PUT", pLocalFilePath)
@@ -145,7 +146,10 @@ Public Class Http
             vstrTargetFileUrl = pTargetUrl & vstrFilePath
 
             '同名ファイルの存在確認
-            If Me.GetWebResponse(vstrTargetFileUrl).StatusCode = Net.HttpStatusCode.OK Then
+            Dim vProbe As System.Net.HttpWebResponse = Me.GetWebResponse(vstrTargetFileUrl)
+            Dim vExists As Boolean = (vProbe.StatusCode = Net.HttpStatusCode.OK)
+            vProbe.Close()
+            If vExists Then
                 Throw New MyException("既に同じ名前のファイルが存在しています。処理を中止します。")
             End If
 
@@ -159,6 +163,7 @@ Public Class Http
             vReqStream = vReq.GetRequestStream()
             vReqStream.Write(vbytImageFile, 0, vbytImageFile.Length)
             vReqStream.Close()
+            vReq.GetResponse().Close()
 
         Catch ex As MyException
             ' The message has already been set above. Only the flag is raised here.
@@ -519,6 +524,8 @@ Public Class HttpServer
     ''' <param name="result"></param>
     ''' <remarks></remarks>
     Public Sub AsyncListenerCallback(ByVal result As IAsyncResult)
+        ' Stopping the listener completes its pending wait, with no request to take.
+        If Not CType(result.AsyncState, System.Net.HttpListener).IsListening Then Exit Sub
         Try
             ' 非同期のコールバックから、リスナーを取り出す (stateに入れて渡される)
             Dim listener As System.Net.HttpListener = CType(result.AsyncState, System.Net.HttpListener)
@@ -585,8 +592,9 @@ Public Class HttpServer
     Public Sub Close()
         runServer = False
         ' Setting runServer alone would leave the loop blocked in WaitOne until the next request,
-        ' so the thread is aborted as well.
+        ' so the thread is aborted as well, and the listener is stopped so the port is freed.
         t.Abort()
+        listener.Stop()
     End Sub
 
     Private mPort As Integer
@@ -769,8 +777,12 @@ Public Class WebBrowser
     ''' <remarks></remarks>
     Public Sub ShowBrowser(ByVal pstrUrl As String)
         ' The string goes to the shell, which opens it with the handler registered for its scheme
-        ' or file type.
-        System.Diagnostics.Process.Start(pstrUrl)
+        ' or file type; under Mono, which has no such shell, xdg-open does that.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", pstrUrl)
+        Else
+            System.Diagnostics.Process.Start(pstrUrl)
+        End If
     End Sub
 
 End Class
