@@ -4,7 +4,7 @@ Imports MidiViewer
 Public Class MidiViewerTests
     Implements IDisposable
 
-    Private Shared ReadOnly _Wav As String = MakeWav(Path.Combine(StartupPath, "View.WAV"), 11025, 16, 1, 0, 0.5, 440, 1.2, 0, 0.6, 330, 1.2, 0, 0.6, 523.25, 1.2, 0, 0.8)
+    Private Shared ReadOnly _Wav As String = MakeWav(Path.Combine(StartupPath, "View.WAV"), 11025, 16, 1, 440, 1.2, 0, 1.2, 330, 1.2, 0, 0.6, 523.25, 1.2, 0, 0.8)
     Private ReadOnly _Log As String = Path.Combine(StartupPath, "midi.log")
     Private ReadOnly _View As MidiView
     Private ReadOnly _Parts As ListPartCollection.CollectionClass.ListPartCollection
@@ -31,11 +31,11 @@ Public Class MidiViewerTests
         End Get
     End Property
 
-    ''' <summary>The note numbers of the note-on messages the MIDI-out stand-in logged.</summary>
-    Private Function LoggedNoteOns() As List(Of Integer)
+    ''' <summary>The note numbers (or the ms since open) of the note-on messages the MIDI-out stand-in logged.</summary>
+    Private Function LoggedNoteOns(Optional ByVal pTimes As Boolean = False) As List(Of Integer)
         If Not File.Exists(_Log) Then Return New List(Of Integer)
-        Return File.ReadAllLines(_Log).Select(Function(l) Convert.ToInt32(l.Split(" "c)(1), 16)) _
-            .Where(Function(m) (m And &HF0) = &H90 AndAlso (m >> 16) > 0).Select(Function(m) (m >> 8) And &H7F).ToList
+        Return File.ReadAllLines(_Log).Select(Function(l) l.Split(" "c)).Where(Function(f) (Convert.ToInt32(f(1), 16) And &HF0) = &H90 AndAlso (Convert.ToInt32(f(1), 16) >> 16) > 0) _
+            .Select(Function(f) If(pTimes, CInt(f(0)), (Convert.ToInt32(f(1), 16) >> 8) And &H7F)).ToList
     End Function
 
     Private Sub WaitIdle()
@@ -63,7 +63,14 @@ Public Class MidiViewerTests
         Pump(1500)
         Assert.True(_View.MidiGridControl1.LineTimeBody.Left > lCursor)
         WaitIdle()
-        Assert.Equal(_Parts.Where(Function(p) p.evpa < 200).Select(Function(p) CInt(p.noteNum)), LoggedNoteOns())
+        Dim lPlayed = _Parts.Where(Function(p) p.evpa < 200).ToList
+        Assert.Equal(lPlayed.Select(Function(p) CInt(p.noteNum)), LoggedNoteOns())
+        ' Each note sounds at its tick, 1.25 ms a tick at tempo 100, after a first note at tick 0 too.
+        Assert.Equal(0, lPlayed(0).posTick)
+        Dim lTimes = LoggedNoteOns(True)
+        For i As Integer = 1 To lTimes.Count - 1
+            Assert.InRange(lTimes(i) - lTimes(0) - (lPlayed(i).PartPosTick + lPlayed(i).posTick - lPlayed(0).PartPosTick) * 1.25, -60, 60)
+        Next
         File.Delete(_Log)
         _View.btnPlay.PerformClick()
         Pump(300)
@@ -105,12 +112,34 @@ Public Class MidiViewerTests
         Assert.False(_View.btnZoomOut.Enabled)
     End Sub
 
-    <Fact> Public Sub DraggingTheRangeLinesSetsTheRange()
-        Dim lLines = _View.MidiGridControl1.picGrid.Controls.OfType(Of LineHorizonMove).ToList
-        Dim lUp As LineHorizonMove = lLines.First(Function(l) l.MaxiMidiNum = 127)
-        Click(lUp, 5, 0, False)
-        GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lUp, {New MouseEventArgs(MouseButtons.Left, 0, 5, (127 - 80) * 10, 0)})
-        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lUp, {New MouseEventArgs(MouseButtons.Left, 1, 5, 0, 0)})
+    ''' <summary>Runs xdotool with the mouse at pControl's point (pX, pY), then lets the program take the events.</summary>
+    Private Sub Mouse(ByVal pControl As Control, ByVal pX As Integer, ByVal pY As Integer, ByVal pAction As String)
+        Dim lAt As Point = pControl.PointToScreen(New Point(pX, pY))
+        Process.Start("xdotool", "mousemove " & lAt.X & " " & lAt.Y & " " & pAction).WaitForExit()
+        Pump(300)
+    End Sub
+
+    <Fact> Public Sub TheMouseScrollsTheRollAndDragsTheRangeLines()
+        Dim lGrid As MidiGridControl = _View.MidiGridControl1
+        Dim lTop As Integer = lGrid.picGrid.Top
+        Mouse(lGrid.VScrollBar1, 8, lGrid.VScrollBar1.Height - 8, "click --repeat 3 --delay 100 1")
+        Assert.Equal(lTop - 3 * lGrid.VScrollBar1.SmallChange, lGrid.picGrid.Top)
+        Mouse(lGrid.VScrollBar1, 8, 8, "click --repeat 150 --delay 10 1")
+        Assert.Equal(0, lGrid.picGrid.Top)
+        Mouse(lGrid.HScrollBar1, lGrid.HScrollBar1.Height + 4, 8, "mousedown 1")
+        For i As Integer = 1 To 3
+            Mouse(lGrid.HScrollBar1, lGrid.HScrollBar1.Height + 4 + i * 40, 8, "")
+        Next
+        Mouse(lGrid.HScrollBar1, lGrid.HScrollBar1.Height + 124, 8, "mouseup 1")
+        Assert.True(lGrid.picGrid.Left < 0)
+        Assert.Equal(-lGrid.HScrollBar1.Value, lGrid.picGrid.Left)
+        Assert.Equal(lGrid.picGrid.Left, lGrid.picGridHead.Left)
+        Dim lUp As LineHorizonMove = lGrid.picGrid.Controls.OfType(Of LineHorizonMove).First(Function(l) l.MaxiMidiNum = 127)
+        Mouse(lUp, -lGrid.picGrid.Left + 20, 1, "mousedown 1")
+        For Each lY In {200, 400, 521}
+            Mouse(lGrid.picGrid, -lGrid.picGrid.Left + 20, lY, "")
+        Next
+        Mouse(lGrid.picGrid, -lGrid.picGrid.Left + 20, 521, "mouseup 1")
         Assert.Equal(80, _View.MaxiMidiNum)
         Dim lRange As MidiNumRange = CType(Member(_View, "_MidiNumRange"), MidiNumRange)
         Assert.Equal(80, lRange.MaxiMidiNum)
@@ -138,7 +167,15 @@ Public Class MidiViewerTests
         Process.Start("chmod", "+x " & lEditor).WaitForExit()
         File.Delete(lOut)
         Dim lInit As InitTab = CType(Member(_View, "_InitTab"), InitTab)
-        lInit.txtPath_Editer.Text = lEditor
+        Dim lSettings As ToolStripDropDownButton = CType(Member(_View, "_btnIniSetting"), ToolStripDropDownButton)
+        lSettings.ShowDropDown()
+        ' Under Mono the drop-down closes once the user works in the file dialog.
+        Answering(Sub(f)
+                      lSettings.HideDropDown()
+                      TypeFileName(lEditor)(f)
+                  End Sub, Sub() lInit.btnOpenForlder.PerformClick())
+        ' A user who finds the drop-down closed opens it again to click OK.
+        If Not lSettings.DropDown.Visible Then lSettings.ShowDropDown()
         lInit.btnOK.PerformClick()
         Assert.Equal(lEditor, New JalvaNex.Xml.XmlIni With {.XmlPath = Path.Combine(StartupPath, "MidiViewer.Conf")}.ReadXml("Conf", "MidiEditer"))
         _View.btnPlay.PerformClick()
@@ -150,6 +187,6 @@ Public Class MidiViewerTests
             If File.Exists(lOut) Then Exit For
             Pump(100)
         Next
-        Assert.Equal(Path.Combine(StartupPath, "~temp.mid").Replace("/", "\"), File.ReadAllText(lOut).Trim.Replace("/", "\"))
+        Assert.Equal(Path.Combine(StartupPath, "~temp.mid"), File.ReadAllText(lOut).Trim)
     End Sub
 End Class

@@ -58,6 +58,22 @@ Public Class ObveToTests
         Assert.Equal(0, lSlider.Value)
     End Sub
 
+    <Fact> Public Sub VerticalSliderWorksInADropDownWithAThumbThatStandsOut()
+        Dim lSlider As New VerticalSlider
+        Dim lDropDown As New ToolStripDropDown
+        lDropDown.Items.Add(New ToolStripControlHost(lSlider))
+        _Form.Show()
+        lDropDown.Show(_Form, 0, 0)
+        Pump(100)
+        lSlider.Value = 50
+        Click(lSlider.PicSlider, 5, 5, False)
+        lSlider.MoveSlider(New Point(5, -15))
+        Assert.Equal(68, lSlider.Value)
+        lDropDown.Close()
+        Assert.NotEqual(ObveTo.My.Resources.BackSrider.GetPixel(5, 5), ObveTo.My.Resources.Srider.GetPixel(5, 5))
+        Assert.NotEqual(ObveTo.My.Resources.BackHSriderBlack.GetPixel(5, 3), ObveTo.My.Resources.BarBlue.GetPixel(5, 5))
+    End Sub
+
     <Fact> Public Sub TrackBarAddOnValShowsItsValue()
         Dim lBar = Host(New TrackBarAddOnVal)
         lBar.Minimum = 50

@@ -99,6 +99,8 @@ Public Class PocketRecorderTests
             _Main._Tempo = 100
         End Try
         Assert.InRange(lClicks.Count, 6, 16)
+        ' Mono's SoundPlayer writes 125 ms blocks: a shorter click is never heard.
+        Assert.All({PocketRecorder.My.Resources.metoro, PocketRecorder.My.Resources.metoro1}, Sub(s) Assert.True(s.Length > 44 + 11025 \ 8))
         Assert.Equal(Enumerable.Range(0, lClicks.Count).Select(Function(i) i Mod 4 = 0), lClicks)
     End Sub
 
@@ -138,6 +140,10 @@ Public Class PocketRecorderTests
         Answering(TypeFileName(Path.Combine(lDir, "b.mp3")), Sub() _Main.btnSave.PerformClick())
         Dim lMp3 As Byte() = File.ReadAllBytes(Path.Combine(lDir, "b.mp3"))
         Assert.True(lMp3(0) = &HFF OrElse System.Text.Encoding.ASCII.GetString(lMp3, 0, 3) = "ID3")
+        _Main.btnPlay.PerformClick()
+        Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
+        Assert.InRange(Player.currentMedia.duration, 1.1, 1.5)
+        _Main.btnStop.PerformClick()
     End Sub
 
     <Fact> Public Sub NewAsksBeforeDiscardingAndOpenLoadsAWav()
@@ -155,7 +161,11 @@ Public Class PocketRecorderTests
 
     <Fact> Public Sub SettingsAreKeptInTheConfig()
         Dim lInit As InitTab = CType(Member(_Main, "_InitTab"), InitTab)
+        _Main._Tempo = 30
         _Main.btnInit.ShowDropDown()
+        Assert.Equal(30, lInit.txtTempo.Value)
+        Click(lInit.picTempo, 2, 2)
+        lInit.txtTempo.Value = 100
         lInit.opt22050hz.Checked = True
         lInit.txtFF_RR_Sec.Value = 5
         lInit.btnOK.PerformClick()
@@ -211,7 +221,27 @@ Public Class PocketRecorderTests
         Assert.Matches("Version [0-9.]+\|OK", lSeen)
     End Sub
 
+    <Fact> Public Sub ASecondCopyLeavesTheFirstCopysRecording()
+        Dim lFirst As Process = Process.Start("mono", Path.Combine(StartupPath, "PocketRecorder.exe"))
+        Threading.Thread.Sleep(5000)
+        File.WriteAllText(_TempWav, "the first copy's recording")
+        Dim lSecond As Process = Process.Start("mono", Path.Combine(StartupPath, "PocketRecorder.exe"))
+        Try
+            Threading.Thread.Sleep(5000)
+            Assert.True(File.Exists(_TempWav))
+        Finally
+            lSecond.Kill()
+            lFirst.Kill()
+        End Try
+    End Sub
+
     <Fact> Public Sub CloseSavesTheConfigAsksAndDeletesTempFiles()
+        Record(1200)
+        Answering(Reply(DialogResult.Cancel), Sub() _Main.Close())
+        File.Delete(Path.Combine(StartupPath, "kept.wav"))
+        Answering(TypeFileName(Path.Combine(StartupPath, "kept.wav")), Sub() _Main.btnSave.PerformClick())
+        Assert.True(File.Exists(Path.Combine(StartupPath, "kept.wav")))
+        _Main.btnNew.PerformClick()
         Record(1200)
         _Main.Left = 40
         Dim lPrompt As String = Answering(Reply(DialogResult.OK), Sub() _Main.Close())
