@@ -117,6 +117,31 @@ Public Class NetworkTests
         Assert.ThrowsAny(Of Net.Sockets.SocketException)(Function() New Net.Sockets.TcpClient("127.0.0.1", 15019))
     End Sub
 
+    <Fact> Public Sub HttpFileUpLoadFromADialogPutsEveryFile()
+        ' A server where no file exists yet (404) and PUT stores one (201), for three uploads.
+        Dim lListener As New Net.HttpListener
+        lListener.Prefixes.Add("http://127.0.0.1:15021/")
+        lListener.Start()
+        Dim lPuts As New List(Of String)
+        Call New Threading.Thread(Sub()
+                                      For i As Integer = 1 To 6
+                                          Dim c As Net.HttpListenerContext = lListener.GetContext()
+                                          If c.Request.HttpMethod = "PUT" Then lPuts.Add(New StreamReader(c.Request.InputStream).ReadToEnd)
+                                          c.Response.StatusCode = If(c.Request.HttpMethod = "PUT", 201, 404)
+                                          c.Response.Close()
+                                      Next
+                                  End Sub) With {.IsBackground = True}.Start()
+        Try
+            Dim lHttp As New Http
+            For i As Integer = 1 To 3
+                lHttp.HttpFileUpLoad("http://127.0.0.1:15021/", New OpenFileDialog With {.FileName = LocalFile("up.txt", "take " & i)})
+            Next
+            Assert.Equal({"take 1", "take 2", "take 3"}, lPuts)
+        Finally
+            lListener.Stop()
+        End Try
+    End Sub
+
     <Fact> Public Sub ShowBrowserOpensTheUrlInTheBrowser()
         Dim lServer As New HttpServer With {.Port = 15019}
         Dim lReceived As New List(Of String)
