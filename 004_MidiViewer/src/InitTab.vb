@@ -51,8 +51,8 @@ Public Class InitTab
             If .ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
                 Return
             End If
-            ' Under Mono the drop-down closes when the dialog opens: it is shown again (reloading the
-            ' box) before the picked file is put in, so OK saves it.
+            ' Under Mono the drop-down closes while the dialog is in use: it is shown again (reloading
+            ' the box) before the picked file is put in, so OK saves it.
             Me.ParentControl.ShowDropDown()
             txtPath_Editer.Text = .FileName
 
