@@ -121,38 +121,27 @@ Public Class InitTab
     ''' </summary>
     Private Sub picPowerLimit_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picPowerLimit.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picPowerLimit)
-        ShowHelp(msg, picPowerLimit)
+        ObveTo.ToolTipShow.ShowTip(Me.ToolTip1, msg, picPowerLimit)
     End Sub
 
     Private Sub picTempo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picTempo.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picTempo)
-        ShowHelp(msg, picTempo)
+        ObveTo.ToolTipShow.ShowTip(Me.ToolTip1, msg, picTempo)
     End Sub
 
     Private Sub picMidiNumRange_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMidiNumRange.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picMidiNumRange)
-        ShowHelp(msg, picMidiNumRange)
+        ObveTo.ToolTipShow.ShowTip(Me.ToolTip1, msg, picMidiNumRange)
     End Sub
 
     Private Sub picFF_RR_Sec_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picFF_RR_Sec.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picFF_RR_Sec)
-        ShowHelp(msg, picFF_RR_Sec)
-    End Sub
-
-    ''' <summary>
-    ''' Under Mono, ToolTip.Show throws InvalidCastException for a control in a ToolStripDropDown;
-    ''' the help then shows on hover only.
-    ''' </summary>
-    Private Sub ShowHelp(ByVal pText As String, ByVal pControl As Control)
-        Try
-            Me.ToolTip1.Show(pText, pControl)
-        Catch ex As InvalidCastException
-        End Try
+        ObveTo.ToolTipShow.ShowTip(Me.ToolTip1, msg, picFF_RR_Sec)
     End Sub
 
     Private Sub picSpeed_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSpeed.MouseDown
         Dim msg As String = Me.ToolTip1.GetToolTip(picSpeed)
-        ShowHelp(msg, picSpeed)
+        ObveTo.ToolTipShow.ShowTip(Me.ToolTip1, msg, picSpeed)
     End Sub
 
 
