@@ -34,8 +34,8 @@ Public Class MidiViewerTests
     ''' <summary>The note numbers (or the ms since open) of the note-on messages the MIDI-out stand-in logged.</summary>
     Private Function LoggedNoteOns(Optional ByVal pTimes As Boolean = False) As List(Of Integer)
         If Not File.Exists(_Log) Then Return New List(Of Integer)
-        Return File.ReadAllLines(_Log).Select(Function(l) l.Split(" "c)).Where(Function(f) (Convert.ToInt32(f(1), 16) And &HF0) = &H90 AndAlso (Convert.ToInt32(f(1), 16) >> 16) > 0) _
-            .Select(Function(f) If(pTimes, CInt(f(0)), (Convert.ToInt32(f(1), 16) >> 8) And &H7F)).ToList
+        Return File.ReadAllLines(_Log).Select(Function(l) l.Split(" "c)).Select(Function(f) New With {.Ms = CInt(f(0)), .Message = Convert.ToInt32(f(1), 16)}) _
+            .Where(Function(m) (m.Message And &HF0) = &H90 AndAlso (m.Message >> 16) > 0).Select(Function(m) If(pTimes, m.Ms, (m.Message >> 8) And &H7F)).ToList
     End Function
 
     Private Sub WaitIdle()
