@@ -98,6 +98,11 @@ Public Class JalvaNexTests
             File.WriteAllText(InDir("HisK2Lib.Config"), "<r><MyExceptionUI><ShowDialog>False</ShowDialog><WriteErrorMsgText>True</WriteErrorMsgText></MyExceptionUI></r>")
             Dim e2 As New ExceptionCus.MyException(, New InvalidOperationException("bad state"))
             Assert.Contains("bad state", File.ReadAllText(InDir("HisK2Lib.MyExceptionUI.txt")))
+            ' A malformed config keeps the defaults (dialog shown) and its error reaches the debug file.
+            File.WriteAllText(InDir("HisK2Lib.Config"), "<r><MyExceptionUI><ShowDialog>maybe</ShowDialog></MyExceptionUI></r>")
+            File.Delete(Path.Combine(Path.GetTempPath, "HisK2Lib.MyExceptionUI.debug.txt"))
+            Assert.Contains("Disk full", Answering(Sub(f) f.Close(), Sub() Call New ExceptionCus.MyException("Disk full").ToString()))
+            Assert.Contains("""maybe""", File.ReadAllText(Path.Combine(Path.GetTempPath, "HisK2Lib.MyExceptionUI.debug.txt")))
         Finally
             Environment.CurrentDirectory = lCurrent
         End Try

@@ -220,7 +220,12 @@ Public Class MyExceptionUI
 
         End If
         '
-        tmpFileObject.WriteFile(tmpMSG, "c:\HisK2Lib.MyExceptionUI.debug.txt", System.IO.SeekOrigin.Begin, False)
+        ' Mono maps no drive letter, so on Unix the debug file goes to the temp folder instead.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            tmpFileObject.WriteFile(tmpMSG, System.IO.Path.Combine(System.IO.Path.GetTempPath, "HisK2Lib.MyExceptionUI.debug.txt"), System.IO.SeekOrigin.Begin, False)
+        Else
+            tmpFileObject.WriteFile(tmpMSG, "c:\HisK2Lib.MyExceptionUI.debug.txt", System.IO.SeekOrigin.Begin, False)
+        End If
         tmpFileObject = Nothing
 
     End Sub
