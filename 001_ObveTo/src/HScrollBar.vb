@@ -107,6 +107,8 @@ Public Class HScrollBar
         _Slider.Top = 0
         _Slider.Height = Me.Height
         _Slider.Width = HScrollBackBar1._BarLine.Width * (LargeChange / Maximum) * 3
+        ' The slider is placed again for the new widths, so it keeps showing the value.
+        Me.Value = _Value
     End Sub
 
     ''' <summary>

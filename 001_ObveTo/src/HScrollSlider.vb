@@ -164,8 +164,8 @@ Public Class HScrollSlider
                     If newB < 0 Then newB = 0
                     If newB > 255 Then newB = 255
 
-                    ' The three-argument form gives full alpha.
-                    aColor = Color.FromArgb(newR, newG, newB)
+                    ' The pixel keeps its alpha, so partly transparent edges stay so.
+                    aColor = Color.FromArgb(aColor.A, newR, newG, newB)
                     Call aBitmap.SetPixel(x, y, aColor)
 
                 End If
@@ -195,10 +195,9 @@ Public Class HScrollSlider
         _SliderLine.Width = Me.Width - _Slider1.Width - _Slider2.Width
 
         _SliderCenter.Top = 0
-        ' Centers the grip on the bar from the grip's current width; a 168 bar and a 16 grip give
-        ' Left 76.
-        _SliderCenter.Left = _SliderLine.Width / 2 - _SliderCenter.Width / 2
+        ' Centers the 16 px grip on the bar; a 168 bar gives Left 76.
         _SliderCenter.Width = 16
+        _SliderCenter.Left = _SliderLine.Width / 2 - _SliderCenter.Width / 2
 
         _Slider2.Top = 0
         _Slider2.Left = _Slider1.Width + _SliderLine.Width

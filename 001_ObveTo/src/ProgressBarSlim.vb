@@ -38,7 +38,7 @@ Public Class ProgressBarSlim
             ' Read back from the bar's width, so truncation can change it; width 143 of 286 with
             ' Maximum 100 gives 50.
             wd = Me.PicBar.Width / Me.Panel1.Width
-            _Value = Int(Me._Maximum * wd)
+            _Value = Int(Me._Minimum + (Me._Maximum - Me._Minimum) * wd)
             Value = _Value
         End Get
 
@@ -46,7 +46,7 @@ Public Class ProgressBarSlim
             ' Values above Maximum are clamped; width 286, Maximum 100, Minimum 0 and value 50
             ' give a bar 143 wide.
             If value >= Me._Maximum Then value = Me._Maximum
-            Dim f As Double = value / (Me._Maximum - Me._Minimum)
+            Dim f As Double = (value - Me._Minimum) / (Me._Maximum - Me._Minimum)
             Me.PicBar.Width = CInt(Int(Me.Panel1.Width * f))
             _Value = value
         End Set
@@ -111,6 +111,8 @@ Public Class ProgressBarSlim
         Me.Height = 11
         Me.Panel1.Height = Me.PicBackBar.Height
         Me.Panel1.Width = Me.PicBackBar.Width - 2
+        ' The bar is rescaled to the new width, so Value stays.
+        If Me._Maximum > Me._Minimum Then Me.Value = _Value
     End Sub
     Private Sub PicBackBar_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseDown, PicBackBar.MouseDown
         If Me.ReadOnly Then Exit Sub
@@ -127,7 +129,7 @@ Public Class ProgressBarSlim
 
     Private Sub SetPicBarWidth(ByVal pLocation As Point)
         If StateMove = eStateMove.Running Then
-            Value = Int(Me.Maximum * (pLocation.X / Panel1.Width))
+            Value = Int(Me.Minimum + (Me.Maximum - Me.Minimum) * (pLocation.X / Panel1.Width))
             ' The width is then set to the click X itself, so the bar ends exactly under the
             ' cursor.
             Me.PicBar.Width = pLocation.X

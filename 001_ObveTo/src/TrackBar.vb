@@ -28,8 +28,8 @@ Public Class TrackBar
         picBackBar.Left = 0
         picBackBar.Width = Me.Width
 
-        ' Every resize returns the knob to the left end, so Value then reads as Minimum.
-        _SliderLeft = 0
+        ' Every resize places the knob again at the current value on the new bar.
+        _SliderLeft = GetSliderLeft(_Value)
         picSlider.Left = _SliderLeft
         picTipDmy.Top = 0
         picTipDmy.Left = GetTipDmyLeft(_SliderLeft)

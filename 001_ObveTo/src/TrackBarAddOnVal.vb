@@ -27,8 +27,8 @@ Public Class TrackBarAddOnVal
         ' and the knob's travel is 189.
         picBackBar.Width = Me.Width - lblValue.Width - lbldmy.Width
 
-        ' Every resize returns the knob to the bar's left end, so Value then reads as Minimum.
-        _SliderLeft = picBackBar.Left
+        ' Every resize places the knob again at the current value on the new bar.
+        _SliderLeft = GetSliderLeft(_Value)
         picSlider.Left = _SliderLeft
         picTipDmy.Top = 0
         picTipDmy.Left = GetTipDmyLeft(_SliderLeft)

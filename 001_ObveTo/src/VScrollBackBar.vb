@@ -155,7 +155,7 @@ Public Class VScrollBackBar
                 If B > 255 Then B = 255
 
                 ' 设置新颜色
-                pColor = Color.FromArgb(R, G, B)
+                pColor = Color.FromArgb(pColor.A, R, G, B)
                 pBitmap.SetPixel(XX, YY, pColor)
 LNext:
             Next

@@ -43,9 +43,10 @@ Public Class VScrollBar
         _Slider.Width = Me.Width
         ' Thumb height is three times the LargeChange share of Maximum: a 200 px line with
         ' LargeChange 10 and Maximum 100 gives 60 px. Maximum must not be zero. Changing these
-        ' properties resizes the thumb only on the next resize. Resetting Top makes Value read
-        ' Minimum without any event.
+        ' properties resizes the thumb only on the next resize. The thumb is then placed again at
+        ' the current value, without any event.
         _Slider.Height = VScrollBackBar1._BarLine.Height * (LargeChange / Maximum) * 3
+        Me.Value = _Value
     End Sub
 
     Public Function GetValueFromSliderTop(ByVal pTop As Double) As Double

@@ -159,9 +159,8 @@ Public Class VScrollSlider
                     If B1 < 0 Then B1 = 0
                     If B1 > 255 Then B1 = 255
 
-                    ' FromArgb with three values gives full alpha, so half-transparent pixels come
-                    ' out opaque. Only pixels with alpha 0 keep their transparency.
-                    pix = Color.FromArgb(R1, G1, B1)
+                    ' The pixel keeps its alpha, so half-transparent pixels stay so.
+                    pix = Color.FromArgb(pix.A, R1, G1, B1)
                     'ピクセルの色を設定する
                     bmp.SetPixel(i, j, pix)
                 End If

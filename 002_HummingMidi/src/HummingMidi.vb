@@ -260,11 +260,12 @@ Public Class HummingMidi
             Me.CreateMoveMax()
         End If
         ' The conversion finishes asynchronously through EvpaMulti events and the FFT timer, so
-        ' this loop pumps messages until the progress value equals _ProgressMaximum exactly. Only
-        ' EditMidiOnFFT_Split and the error branch of TimerThreadStateControl set that value.
+        ' this loop pumps messages until the progress value reaches _ProgressMaximum. Only
+        ' EditMidiOnFFT_Split and the error branch of TimerThreadStateControl set that value; after
+        ' an error, workers still running may add to it.
         Do
             System.Windows.Forms.Application.DoEvents()
-            If Me._ProgressValue = Me._ProgressMaximum Then Exit Do
+            If Me._ProgressValue >= Me._ProgressMaximum Then Exit Do
         Loop While True
         Return Not Me.IsError
     End Function
@@ -318,8 +319,10 @@ Public Class HummingMidi
         Dim whb As WaveHeaderByte : whb.SetFix()
         Dim cntReadByte As Int32 = 0
         ' The offset argument of Read is the position in the target array, so cntReadByte stays 0
-        ' while the stream moves forward. The header is read as fixed fields of 4, 4, 4, 4, 4, 2,
-        ' 2, 4, 4, 2, 2, 4 and 4 bytes, 44 in all, directly before the samples.
+        ' while the stream moves forward. The header is read as fields of 4, 4, 4, 4, 4, 2, 2, 4,
+        ' 4, 2 and 2 bytes; the rest of a longer "fmt " chunk and any chunk before "data" are
+        ' skipped, then the 4 and 4 bytes of the data chunk's header come directly before the
+        ' samples.
         ms.Read(whb.sRIFF, cntReadByte, whb.sRIFF.Length)
         ms.Read(whb.RiffSize, cntReadByte, whb.RiffSize.Length)
         ms.Read(whb.sWAVE, cntReadByte, whb.sWAVE.Length)
@@ -331,8 +334,15 @@ Public Class HummingMidi
         ms.Read(whb.AvgBytesPerSec, cntReadByte, whb.AvgBytesPerSec.Length)
         ms.Read(whb.BlockSize, cntReadByte, whb.BlockSize.Length)
         ms.Read(whb.BitPerSec, cntReadByte, whb.BitPerSec.Length)
+        ms.Seek(BitConverter.ToInt32(whb.FmtSize, 0) - 16, SeekOrigin.Current)
         ms.Read(whb.sData, cntReadByte, whb.sData.Length)
         ms.Read(whb.DataSize, cntReadByte, whb.DataSize.Length)
+        Do Until System.Text.Encoding.ASCII.GetString(whb.sData) = "data" OrElse ms.Position >= ms.Length
+            ' A chunk's size is padded to an even number of bytes.
+            ms.Seek((BitConverter.ToInt32(whb.DataSize, 0) + 1) And Not 1, SeekOrigin.Current)
+            ms.Read(whb.sData, cntReadByte, whb.sData.Length)
+            ms.Read(whb.DataSize, cntReadByte, whb.DataSize.Length)
+        Loop
         ' DataSize is clamped to the range 0 to the bytes actually left. For example, a header
         ' claiming 1,000,000 with 800,000 left gives 800,000, and wh.DataSize keeps that clamped
         ' count.
@@ -767,10 +777,9 @@ Public Class HummingMidi
 
                 Dim ff As fft
                 For Each ff In Me._FftList(p.ThreadNo)
-                    ' The stop test scans every frame this thread has collected so far, not only
-                    ' the current note's. Once any note in the thread has a frame above C2, later
-                    ' notes pass on their first try.
-                    If ff.hz > mi.scale(mi.IndexFromMnemonic("C2")) Then
+                    ' Only the current note's frames count, so each note retries until it has a
+                    ' frame above C2 of its own.
+                    If ff.NoteIdx = part.NoteIdx AndAlso ff.hz > mi.scale(mi.IndexFromMnemonic("C2")) Then
                         crtHz = True
                         If tryNo = 1 Then Debug.Print("リトライ 1回目でHz取得 -- " & part.NoteIdx)
                         If tryNo = 2 Then Debug.Print("リトライ 2回目でHz取得 -- " & part.NoteIdx)

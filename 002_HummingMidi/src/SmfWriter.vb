@@ -141,7 +141,7 @@ Public Class SmfWriter
         Next
 
         ' The added one counts the conductor track that SaveMidi writes first.
-        _TrackCnt = Int16.Parse(CStr(trackList.Count + 1), Globalization.NumberStyles.HexNumber)
+        _TrackCnt = trackList.Count + 1
         trackList = Nothing
 
     End Sub
@@ -205,9 +205,9 @@ Public Class SmfWriter
         Dim datEnd() As Byte = {&H0, &HFF, &H2F, &H0}
         msTrack1.Write(datEnd, _offset, datEnd.Length)
 
-        ' Only the lowest length byte is written; the conductor track must stay under 256 bytes or
-        ' CByte throws.
-        Dim trackSize1() As Byte = {&H0, &H0, &H0, CByte(Int16.Parse(Hex(msTrack1.Length), Globalization.NumberStyles.HexNumber))}
+        ' The length is written as four big-endian bytes, as for the note tracks.
+        Dim trackSize1() As Byte = BitConverter.GetBytes(CInt(msTrack1.Length))
+        If BitConverter.IsLittleEndian Then trackSize1 = ReverseBytes(trackSize1) 'バイト配列順序反転
 
         With _Ms
             .Write(TrackHeaderArray, _offset, TrackHeaderArray.Length)

@@ -49,7 +49,9 @@ Public Class fErrorMsg
 
                     lObj = mDataTable.Rows(li行)(li列)
 
-                    If TypeOf lObj Is String Or TypeOf lObj Is Int16 Or TypeOf lObj Is Integer Or TypeOf lObj Is Long Or TypeOf lObj Is Int32 Or TypeOf lObj Is Decimal Or TypeOf lObj Is Double Or TypeOf lObj Is Single Or TypeOf lObj Is Boolean Then
+                    ' A typed column (e.g. a date column) shows its values as they are; only an Object
+                    ' column can take the XML text in their place.
+                    If TypeOf lObj Is String Or TypeOf lObj Is Int16 Or TypeOf lObj Is Integer Or TypeOf lObj Is Long Or TypeOf lObj Is Int32 Or TypeOf lObj Is Decimal Or TypeOf lObj Is Double Or TypeOf lObj Is Single Or TypeOf lObj Is Boolean Or mDataTable.Columns(li列).DataType IsNot GetType(Object) Then
                         '何もしない
                     Else
                         Dim lstr As String
@@ -119,10 +121,12 @@ Public Class fErrorMsg
 
     Function SerializeString(ByVal pObj As Object) As String
 
-        Dim xs As New System.Xml.Serialization.XmlSerializer(pObj.GetType)
+        Dim xs As System.Xml.Serialization.XmlSerializer
         Dim sb As New System.Text.StringBuilder
         Dim sw As New IO.StringWriter(sb)
         Try
+            ' A type that XmlSerializer cannot take (e.g. DBNull) fails here and gives "".
+            xs = New System.Xml.Serialization.XmlSerializer(pObj.GetType)
             xs.Serialize(sw, pObj)
             Return sb.ToString
         Catch ex As Exception

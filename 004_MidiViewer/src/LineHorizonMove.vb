@@ -73,6 +73,8 @@ Public Class LineHorizonMove
     ''' Snaps to the nearest multiple of _RowHeight, e.g. 1234 becomes 1230 and 1237 becomes 1240.
     ''' </summary>
     Private Sub LineHorizonMove_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+        ' Only the left button drags, as in MouseDown.
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         'UPした時に位置を補正
         If _LineTop Mod _RowHeight < _RowHeight / 2 Then
             '下へ補正

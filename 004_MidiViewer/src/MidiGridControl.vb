@@ -922,11 +922,12 @@ Public Class MidiGridControl
         ' This pages forward once the cursor passes 1/1.2 of the visible width. With Panel2 444 px
         ' wide, that is past about 370 px, and the page is 333 px (0.75 of the width).
         If iLeft > Me.Panel2.Width * (1 / 1.2) Then
-            Dim iNewValue As Integer = CType(Me.Panel2.Width * 0.75, Integer)
-            Dim iOldValue As Integer = 0
+            Dim iNewValue As Integer = Me.HScrollBar1.Value + CType(Me.Panel2.Width * 0.75, Integer)
+            Dim iOldValue As Integer = Me.HScrollBar1.Value
             Me.ScrollPaging(iOldValue, iNewValue)
         ElseIf Me.LineTimeBody.Left < Math.Abs(Me.picGrid.Left) Then
-            Dim iNewValue As Integer = (Me.picGrid.Left * -1) - Me.LineTimeBody.Left
+            ' Scrolls back so that the cursor stands at the left edge.
+            Dim iNewValue As Integer = Me.LineTimeBody.Left
             Dim iOldValue As Integer = Me.HScrollBar1.Value
             Me.ScrollPaging(iOldValue, iNewValue)
         End If
@@ -941,8 +942,8 @@ Public Class MidiGridControl
         Dim iNewValue As Integer = CType(pNewValue, Integer)
         Dim iOldValue As Integer = CType(pOldValue, Integer)
 
-        If iNewValue >= Me.HScrollBar1.Maximum - Me.VScrollBar1.LargeChange Then
-            iNewValue = Me.HScrollBar1.Maximum - Me.VScrollBar1.LargeChange
+        If iNewValue >= Me.HScrollBar1.Maximum - Me.HScrollBar1.LargeChange Then
+            iNewValue = Me.HScrollBar1.Maximum - Me.HScrollBar1.LargeChange
         End If
 
         If iNewValue <= Me.HScrollBar1.Minimum Then
@@ -960,6 +961,9 @@ Public Class MidiGridControl
     Public Sub Close()
 
         Me._PartListCollection = Nothing
+        ' A running playback timer is stopped, so no tick touches the released controls.
+        Me._Playing = False
+        If Me._TimerPlayScroll IsNot Nothing Then Me._TimerPlayScroll.Dispose()
         Me._TimerPlayScroll = Nothing
 
         Me.picGrid.Controls.Clear()

@@ -174,8 +174,9 @@ Public Class MidiPlayer
 
                     If _PlayStop = True Then Exit Sub
                     ' Rests use posTick only. Example: previous posTick 480 with durTick 240 and
-                    ' next posTick 960 give a 240-tick wait, 300 ms at tempo 100.
-                    If lastPosTick >= 0 AndAlso lastPosTick + lastDurTick <> tempListPart.posTick Then
+                    ' next posTick 960 give a 240-tick wait, 300 ms at tempo 100. A note that starts
+                    ' before the previous one ends gets no wait.
+                    If lastPosTick >= 0 AndAlso lastPosTick + lastDurTick < tempListPart.posTick Then
                         pSleepTime = tempListPart.posTick - (lastPosTick + lastDurTick)
                         SleepWait(pSleepTime)
                     End If

@@ -482,8 +482,8 @@ Public Class MidiView
   
     Private Sub MidiGridControl1_CurrentLineChanged(ByVal pCurrentTick As Integer) Handles MidiGridControl1.CurrentLineChanged
         ' The flag must be set before StopSound, so the tick handler that sees the finished run
-        ' starts playback again.
-        _ChangePlayCurrent = True
+        ' starts playback again. It is set only when StopSound really stops a playback.
+        _ChangePlayCurrent = (_mplay.PlayStop = False AndAlso TimerPlayer.Enabled = True)
         StopSound()
     End Sub
 

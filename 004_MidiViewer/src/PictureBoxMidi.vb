@@ -134,8 +134,8 @@ Public Class PictureBoxMidi
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub PictureBoxMidi_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        ' Runs on the release of any button, not only the left.
-        NoteOff()
+        ' Only the left button sounds a note, so only its release ends one.
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then NoteOff()
     End Sub
 #End Region
 

@@ -8,8 +8,8 @@ Module MemoryRelease
     '**********************************
     <DllImport("KERNEL32.DLL", EntryPoint:="SetProcessWorkingSetSize", SetLastError:=True, CallingConvention:=CallingConvention.StdCall)> _
     Public Function SetProcessWorkingSetSize(ByVal pProcess As IntPtr, _
-   ByVal dwMinimumWorkingSetSize As Integer, _
-   ByVal dwMaximumWorkingSetSize As Integer _
+   ByVal dwMinimumWorkingSetSize As IntPtr, _
+   ByVal dwMaximumWorkingSetSize As IntPtr _
    ) As Boolean
     End Function
 
@@ -25,7 +25,7 @@ Module MemoryRelease
         hProcess = GetCurrentProcess()
         ' Passing -1 for both sizes asks Windows to trim as many pages as possible from the
         ' working set.
-        SetProcessWorkingSetSize(hProcess, -1, -1)
+        SetProcessWorkingSetSize(hProcess, New IntPtr(-1), New IntPtr(-1))
 
     End Sub
 End Module

@@ -170,13 +170,14 @@ Partial Public Class fMain
             btnPlay.Enabled = True
 
             ' This waits, pumping messages, until the player reports Playing or Paused, so the
-            ' button shows the state actually reached. It only exits on one of those two states.
+            ' button shows the state actually reached. Stopped or Undefined (nothing could be
+            ' played, or it has already ended) also ends the wait, showing Play.
             Do
                 If _mediaPlayer.playState = WMPLib.WMPPlayState.wmppsPlaying Then
                     btnPlay.Image = My.Resources.Pause
                     btnPlay.Text = "一時停止"
                     Exit Do
-                ElseIf _mediaPlayer.playState = WMPLib.WMPPlayState.wmppsPaused Then
+                ElseIf _mediaPlayer.playState = WMPLib.WMPPlayState.wmppsPaused Or _mediaPlayer.playState = WMPLib.WMPPlayState.wmppsStopped Or _mediaPlayer.playState = WMPLib.WMPPlayState.wmppsUndefined Then
                     btnPlay.Image = My.Resources.Play1
                     btnPlay.Text = "再生"
                     Exit Do
@@ -283,7 +284,7 @@ Partial Public Class fMain
         If m.Msg = &H312 Then
             Select Case m.WParam
                 Case mHotKeys.hotkeyID_PS
-                    btnPlay_Click(Me, Nothing)
+                    If btnPlay.Enabled Then btnPlay_Click(Me, Nothing)
                 Case mHotKeys.hotkeyID_RR
                     If CheckPlayerState() = True Then
                         Dim Playtime As Integer = _mediaPlayer.controls.currentPosition
@@ -665,6 +666,8 @@ Partial Public Class fMain
                 _SelectWavePath = .FileName
                 IdleState()
                 _Conf.WrtXml("PRec", "conf", "SaveFolder", New FileInfo(.FileName).DirectoryName)
+            Else
+                IdleState()
             End If
         End With
     End Sub
@@ -935,7 +938,7 @@ Partial Public Class fMain
             Dim sMyEx As New JalvaNex.ExceptionCus.MyException(, ex)
             sMyEx = Nothing
         Finally
-            HummingMidi.Close()
+            If HummingMidi IsNot Nothing Then HummingMidi.Close()
             HummingMidi = Nothing
             System.GC.Collect()
             MemoryRelease.Release()

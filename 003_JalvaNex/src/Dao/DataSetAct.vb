@@ -306,6 +306,7 @@ Public Class DataSetAct : Inherits Base
     ''' <remarks></remarks>
     Public Sub Close()
         _cmd = Nothing
+        If _con IsNot Nothing Then _con.Close()
         _con = Nothing
     End Sub
     ''' <summary>主キー取得</summary>
@@ -355,6 +356,7 @@ Public Class DataSetAct : Inherits Base
 
             _dr = Nothing
             _cmd = Nothing
+            _con.Close()
             _con = Nothing
 
             Return _ColumnList

@@ -84,6 +84,8 @@ Public Class ExecuteNonQuery : Inherits Base
     ''' <summary>閉じる</summary>
     ''' <remarks></remarks>
     Public Sub Close()
+        If _cmd IsNot Nothing Then _cmd.Dispose()
+        If _con IsNot Nothing Then _con.Close()
         _con = Nothing
     End Sub
 End Class

@@ -44,7 +44,9 @@ Public Class DllRunFromXML
                             End With
                         Case "SetProperty"
                             Dim lobjParam(0) As Object
-                            lobjParam(0) = Convert.ChangeType(.Fields("Value"), System.Type.GetType("System.Int16"))
+                            ' The property's type comes from the class info, as a method's parameter types do.
+                            lXmlSubClass.FindRecordAttribute("Name", .Fields("Name"), "MemberType", "Property")
+                            lobjParam(0) = Convert.ChangeType(.Fields("Value"), System.Type.GetType(lXmlSubClass.Fields("ReturnType")))
 
                             Call ldrDll.SetProperty(.Fields("Name"), lobjParam)
                         Case "GetProperty"

@@ -60,8 +60,10 @@ Public Class File
                         'ファイル末尾追加
                         strMsg02 = strMsg01 & input
 
-                    ' Only Begin and End are supported; SeekOrigin.Current throws here.
+                    ' Only Begin and End are supported; SeekOrigin.Current throws here, after the
+                    ' opened file is closed.
                     Case Else
+                        strObj.Close()
                         Throw New JalvaNex.ExceptionCus.MyException("サポート対象外オプションです。")
                 End Select
 

@@ -139,9 +139,9 @@ Public Class EnumMemberInfo
 
         Dim mList As New System.Collections.ArrayList
         Dim mType As Type = GetType(T) '型情報を取得 
-        ' For an enum, GetFields also returns the instance field value__, which holds the
+        ' Only the static fields are the enum's members; the instance field value__ holds the
         ' underlying value.
-        For Each mMem As MemberInfo In mType.GetFields
+        For Each mMem As MemberInfo In mType.GetFields(BindingFlags.Public Or BindingFlags.Static)
             mList.Add(mMem.Name)
         Next
         Return mList

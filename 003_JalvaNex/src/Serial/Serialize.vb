@@ -17,6 +17,7 @@ Namespace Serial
 
             ' XmlSerializerオブジェクトを作成
             Dim xmlSerializer As New System.Xml.Serialization.XmlSerializer(pObj.GetType)
+            Dim sw As System.IO.StreamWriter = Nothing
 
             Try
 
@@ -30,7 +31,7 @@ Namespace Serial
                 End If
 
                 ' 書き込むファイルを開く
-                Dim sw As New System.IO.StreamWriter(pXmlPath, False, e)
+                sw = New System.IO.StreamWriter(pXmlPath, False, e)
                 ' シリアル化し、XMLファイルに保存する
                 xmlSerializer.Serialize(sw, pObj)
                 ' ファイルを閉じる
@@ -39,6 +40,7 @@ Namespace Serial
 
             Catch ex As Exception
                 Me.IsError = True '230113
+                If sw IsNot Nothing Then sw.Close()
 
                 Dim mExp As New MyException("", ex)
                 mExp = Nothing

@@ -175,8 +175,16 @@ Namespace Sound
                 .Read(dw.AvgBytesPerSec, i, dw.AvgBytesPerSec.Length)
                 .Read(dw.BlockSize, i, dw.BlockSize.Length)
                 .Read(dw.BitPerSec, i, dw.BitPerSec.Length)
+                ' The rest of a longer "fmt " chunk, and any chunk before "data", is skipped.
+                .Seek(BitConverter.ToInt32(dw.FmtSize, 0) - 16, IO.SeekOrigin.Current)
                 .Read(dw.sData, i, dw.sData.Length)
                 .Read(dw.DataSize, i, dw.DataSize.Length)
+                Do Until System.Text.Encoding.ASCII.GetString(dw.sData) = "data" OrElse .Position >= .Length
+                    ' A chunk's size is padded to an even number of bytes.
+                    .Seek((BitConverter.ToInt32(dw.DataSize, 0) + 1) And Not 1, IO.SeekOrigin.Current)
+                    .Read(dw.sData, i, dw.sData.Length)
+                    .Read(dw.DataSize, i, dw.DataSize.Length)
+                Loop
             End With
 
             Dim Size As Integer = BitConverter.ToInt32(dw.DataSize, 0)
@@ -234,7 +242,7 @@ Namespace Sound
             Dim ptr As IntPtr
 
             'Byte[]の要素数
-            i4 = Runtime.InteropServices.Marshal.SizeOf(dw.Data(0)) * dw.Data.Length
+            i4 = Runtime.InteropServices.Marshal.SizeOf(GetType(Byte)) * dw.Data.Length
             'com領域の確保
             ptr = Runtime.InteropServices.Marshal.AllocHGlobal(i4)
             'COM領域にByte[]をコピー

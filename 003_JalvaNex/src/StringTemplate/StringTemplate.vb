@@ -116,8 +116,11 @@ Public Structure StringTemplate
                         _LoopEnd = "</$" & ReceiveObjName & ">"
                         ' This rewrites each line that holds a loop tag down to the bare tag. The
                         ' CRLF-suffixed lookups below depend on that. On a malformed tag line it
-                        ' returns False and SetAttribute stops.
+                        ' sets IsError, returns False and SetAttribute stops.
                         If ChkTemplateLines() = False Then Exit Sub
+                        ' An end tag on the last line gets the line break that the lookups below
+                        ' expect.
+                        If TemplateLines.EndsWith(_LoopEnd) Then TemplateLines = TemplateLines & vbCrLf
                     Case 1
                         _LooStart = "<$" & ReceiveObjName & ":csv>"
                         _LoopEnd = "</$" & ReceiveObjName & ":csv>"
@@ -191,10 +194,10 @@ Public Structure StringTemplate
                         End If
                     End If
 
-                    If SetStr = "" Then
+                    If SetStr = "" AndAlso Not TypeOf ReceiveObj Is DataTable AndAlso Not TypeOf ReceiveObj Is System.Array Then
                         ' This is the fallback for any other object. Count and GetEnumerator are
                         ' late-bound, and a missing member throws, which is caught and sets
-                        ' IsError.
+                        ' IsError. An empty DataTable or array has no rows and stays "".
                         SetStr = SetAttribute_UserClassEnumerator(eFunc, ReceiveObjName, ReceiveObj)
                     End If
 
@@ -233,7 +236,6 @@ Public Structure StringTemplate
     Private Function SetAttribute_DataTable(ByVal pFuncType As eFuncType, ByVal pReceiveObjName As String, ByVal ReceiveObj As Object) As String
 
         Try
-            IsError = False
 
             Dim iStr As New MyString
             Dim rtObj As String = ""
@@ -299,13 +301,14 @@ Public Structure StringTemplate
                         rtObj = rtObj & ParamLine & vbCrLf
                     Case eFuncType.CsvLoop
                         ' When a CSV row holds an if block, the Separator goes inside it, just
-                        ' before the last $endif$. A row whose condition fails without an else
-                        ' then drops its separator along with its text. Because this happens on
-                        ' every row, the last row also gets one, and "\\csvend\\" lets
-                        ' SetAttribute_AfterChange remove it.
+                        ' before the last $endif$ and before its $else$. A row whose condition
+                        ' fails without an else then drops its separator along with its text.
+                        ' Because this happens on every row, the last row also gets one, and
+                        ' "\\csvend\\" lets SetAttribute_AfterChange remove it.
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
+                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             ' Rows "a", "b", "c" give DataMaxOffset 2, so rows 0 and 1 get a
@@ -343,7 +346,6 @@ Public Structure StringTemplate
 
     Private Function SetAttribute_ListClass(ByVal pFuncType As eFuncType, ByVal pReceiveObjName As String, ByVal pReceiveObj As Object) As String
         Try
-            IsError = False
             ' An empty list yields "", which lets SetAttribute try the later handlers.
             If pReceiveObj.Count = 0 Then Return ""
 
@@ -405,6 +407,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
+                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             rtObj = rtObj & ParamLine & Separator
@@ -437,7 +440,6 @@ Public Structure StringTemplate
     Private Function SetAttribute_UserClassEnumerator(ByVal pFuncType As eFuncType, ByVal pReceiveObjName As String, ByVal pReceiveObj As Object) As String
 
         Try
-            IsError = False
 
             Dim iStr As New MyString
             Dim ParamLine As String = ""
@@ -486,8 +488,8 @@ Public Structure StringTemplate
                     End If
                 Loop
 
-                ' Every public method with no parameters, inherited ones included, is invoked once
-                ' per row, whether or not the template uses it. Its result fills "$name.Method$".
+                ' A public method with no parameters, inherited ones included, is invoked once per
+                ' row when the template uses it. Its result fills "$name.Method$".
                 Dim fieldEnumerator3 As IEnumerator = row.GetType.GetMethods.GetEnumerator
 
                 Dim FieldMethod As MethodInfo
@@ -496,7 +498,7 @@ Public Structure StringTemplate
 
                     Dim MethodsParam() As ParameterInfo = FieldMethod.GetParameters()
 
-                    If MethodsParam.Length = 0 Then
+                    If MethodsParam.Length = 0 AndAlso ParamLine.IndexOf("$" & pReceiveObjName & "." & FieldMethod.Name & "$") > -1 Then
                         Dim FieldValue As Object = row.GetType.InvokeMember(FieldMethod.Name, BindingFlags.InvokeMethod, Nothing, row, Nothing)
                         If FieldValue IsNot Nothing Then
                             ParamLine = ParamLine.Replace("$" & pReceiveObjName & "." & FieldMethod.Name & "$", FieldValue.ToString)
@@ -516,6 +518,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
+                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             rtObj = rtObj & ParamLine & Separator
@@ -547,7 +550,6 @@ Public Structure StringTemplate
 
     Private Function SetAttribute_ArrayList(ByVal pFuncType As eFuncType, ByVal pReceiveObjName As String, ByVal pReceiveObj As Object) As String
         Try
-            IsError = False
 
             '//要素が一つもないなら終了
             If TypeOf pReceiveObj Is System.Collections.ArrayList Then
@@ -594,6 +596,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
+                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             rtObj = rtObj & ParamLine & Separator
@@ -626,7 +629,6 @@ Public Structure StringTemplate
 
     Private Function SetAttribute_UserClass(ByVal pReceiveObjName As String, ByVal pReceiveObj As Object) As String
         Try
-            IsError = False
 
             Dim wType As Type
 
@@ -636,6 +638,8 @@ Public Structure StringTemplate
             Do Until pEnumerator.MoveNext = False
                 pInfo = CType(pEnumerator.Current, PropertyInfo)
                 Dim GetVal As Object = ""
+                ' Indexed properties need arguments, so they are skipped.
+                If pInfo.GetIndexParameters.Length > 0 Then Continue Do
                 GetVal = wType.InvokeMember(pInfo.Name, BindingFlags.GetProperty, Nothing, pReceiveObj, Nothing)
                 If GetVal IsNot Nothing Then
                     TemplateLines = TemplateLines.Replace("$" & pReceiveObjName & "." & pInfo.Name & "$", GetVal.ToString)
@@ -710,8 +714,10 @@ Public Structure StringTemplate
             Return True
 
         Catch ex As MyException
+            IsError = True
             Return False
         Catch ex As Exception
+            IsError = True
             Return False
         End Try
 
@@ -753,7 +759,6 @@ Public Structure StringTemplate
     ''-----------------------------------------------------------------------------------------------------------------
     Private Function GetIfCondition(ByVal pLines As String, Optional ByVal pAfterChange As Boolean = False) As String
         Try
-            IsError = False
 
             Dim iStr As New MyString
             Dim rtObj, TemplateLines As String
@@ -827,7 +832,8 @@ Public Structure StringTemplate
                     _IfCancel = False
                 End If
 
-                ParamLine = iStr.GetWord_LeftFind(TemplateLines, "$if(", "$endif$", True)
+                ' The innermost block goes first: the last "$if(" before the first "$endif$".
+                ParamLine = iStr.GetWord_RigthFind(TemplateLines.Substring(0, TemplateLines.IndexOf("$endif$") + 7), "$if(", "$endif$", True)
                 ' Going through a temporary marker replaces every identical copy of the block with
                 ' the one evaluated result.
                 TemplateLines = TemplateLines.Replace(ParamLine, "<%IfVal%>")
@@ -863,7 +869,6 @@ Public Structure StringTemplate
     Private Function GetIfConditionEdit(ByVal pLines As String) As String
 
         Try
-            IsError = False
 
             Dim iStr As New MyString
             Dim rtObj, TemplateLines As String
@@ -987,14 +992,17 @@ Public Structure StringTemplate
             Next
             Return rtObj
         Catch ex As MyException
+            IsError = True
             Exit Try
         Catch ex As Exception
+            IsError = True
             Dim AppEx As New MyException(Nothing, ex)
             AppEx = Nothing
             Exit Try
         End Try
         iStr = Nothing
-        ' After a failure this returns "", and that empty text becomes the template at the caller.
+        ' After a failure this sets IsError and returns "", which becomes the template at the
+        ' caller.
         Return ""
 
     End Function

@@ -74,6 +74,8 @@ Public Class Http
 
         Catch ex As Exception
             IsError = True
+            ' An error status still comes with a response, which is closed to free the connection.
+            If TypeOf ex Is System.Net.WebException AndAlso CType(ex, System.Net.WebException).Response IsNot Nothing Then CType(ex, System.Net.WebException).Response.Close()
             Dim vobjMyEx As New MyException("", ex)
             vobjMyEx = Nothing
         Finally
@@ -389,8 +391,13 @@ Public Class Http
             IsError = False
 
             ' pCmdMsg is appended with no separator or encoding, so the caller supplies "?" or "/"
-            ' as needed. GetWebResponse does not throw for HTTP errors; it sets IsError itself.
-            GetWebResponse(pUrl & pCmdMsg)
+            ' as needed. GetWebResponse does not throw for HTTP errors; it returns their response,
+            ' which sets IsError here and is closed.
+            Dim vRes As System.Net.HttpWebResponse = GetWebResponse(pUrl & pCmdMsg)
+            If vRes IsNot Nothing Then
+                If vRes.StatusCode >= 400 Then IsError = True
+                vRes.Close()
+            End If
 
             ' Always returns Nothing; callers check IsError instead.
             Return Nothing
@@ -483,7 +490,14 @@ Public Class HttpServer
         Dim vstrPath As String = "http://*:<%Port%>/"
         vstrPath = vstrPath.Replace("<%Port%>", CStr(Port))
         Dim vstrPathList As String() = New String() {vstrPath}
-        Call AsyncListener(vstrPathList)
+        ' This runs on its own thread, so a failure to start (port in use) is reported here.
+        Try
+            Call AsyncListener(vstrPathList)
+        Catch ex As Exception
+            IsError = True
+            Dim vobjMyEx As New MyException(Nothing, ex)
+            vobjMyEx = Nothing
+        End Try
 
     End Sub
 
@@ -574,8 +588,8 @@ Public Class HttpServer
             IsError = True
             Dim vobjMyEx As New MyException(Nothing, ex)
             vobjMyEx = Nothing
-            ' Any failure while handling a request stops the whole server.
-            Me.Close()
+            ' A failed request stops the server only when the listener itself has stopped.
+            If Not CType(result.AsyncState, System.Net.HttpListener).IsListening Then Me.Close()
         End Try
     End Sub
     Dim t As System.Threading.Thread
@@ -592,9 +606,9 @@ Public Class HttpServer
     Public Sub Close()
         runServer = False
         ' Setting runServer alone would leave the loop blocked in WaitOne until the next request,
-        ' so the thread is aborted as well, and the listener is stopped so the port is freed.
+        ' so the thread is aborted as well, and the listener is closed so the port is freed.
         t.Abort()
-        listener.Stop()
+        listener.Close()
     End Sub
 
     Private mPort As Integer

@@ -157,6 +157,7 @@ Namespace Web
                 ' 接続が失敗だったら後処理
                 If Not Me.FtpClient.Connect() Then
                     mFtpLog.StatasBar.Text = "接続失敗"
+                    mFtpLog.OK_Button.Enabled = True
                     Me.FtpClient.Close()
                     Me.FtpClient = Nothing
                     mblnFtpErrNo = 1
@@ -250,6 +251,8 @@ Namespace Web
 
                 Exit Sub
 L3:
+                If Not Me.FtpClient Is Nothing Then Me.FtpClient.Close()
+                If mFtpLog Is Nothing Then mFtpLog = New fFtpLog
                 mFtpLog.txtFtpLog.SelectionColor = Color.Red
                 mFtpLog.txtFtpLog.AppendText(Err.Description)
                 mFtpLog.txtFtpLog.Focus()

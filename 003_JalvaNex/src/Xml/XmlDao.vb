@@ -344,6 +344,8 @@ Public Class XmlDao
 		Get
 			Try
 				Dim i As Integer = 0
+				' Nothing when the record has no such field, not an earlier call's values.
+				mGetFieldsArray = Nothing
 				Dim Ienum As System.Collections.IEnumerator = Me.Element_Record.GetEnumerator()
 				Do While Ienum.MoveNext
 					Dim wElement As XmlElement = CType(Ienum.Current, XmlElement)
@@ -414,6 +416,7 @@ Public Class XmlDao
 						Me.Element_Field = CType(Ienum.Current, XmlElement)
 						If Me.Element_Field.Name = pFieldName And Me.Element_Field.GetAttribute(pstrAttributesName01) = pstrAttributesValue01 Then
 							wblnNewCreate = False
+							Exit Do
 						End If
 					Loop
 				End If
@@ -451,8 +454,9 @@ Public Class XmlDao
 	''' caught here and not passed to the caller.
 	''' </summary>
 	Public Sub UpdateRecord()
+		Dim txtWriter As XmlTextWriter = Nothing
 		Try
-			Dim txtWriter As New XmlTextWriter(Me.XmlPath, System.Text.Encoding.UTF8)
+			txtWriter = New XmlTextWriter(Me.XmlPath, System.Text.Encoding.UTF8)
 			txtWriter.Formatting = Formatting.Indented
 			Me.mDoc.Save(txtWriter)
 			txtWriter.Flush()
@@ -463,6 +467,7 @@ Public Class XmlDao
 			Dim wMyEX As New ExceptionCus.MyException(Nothing, ex)
 			wMyEX = Nothing
 		Finally
+			If txtWriter IsNot Nothing Then txtWriter.Close()
 		End Try
 	End Sub
 End Class

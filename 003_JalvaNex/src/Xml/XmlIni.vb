@@ -35,6 +35,7 @@ Public Class XmlIni
 	''' </summary>
 	Public Function FindVal(ByVal pFindKey As String, ByVal pFindVal As String, ByVal pGetKey As String) As String
 
+		If Me.mDoc.DocumentElement Is Nothing Then Return ""
 		Dim Ienum As System.Collections.IEnumerator = Me.mDoc.DocumentElement.GetEnumerator()
 		Do While Ienum.MoveNext
 			Dim wElement As XmlNode = CType(Ienum.Current, XmlNode)
