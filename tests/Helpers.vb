@@ -23,6 +23,17 @@ Public Module Helpers
         Return pPath
     End Function
 
+    ''' <summary>Rewrites a WAV of MakeWav with an 18-byte "fmt " chunk and an odd-sized "LIST" chunk before "data".</summary>
+    Public Function WithExtraChunks(ByVal pPath As String) As String
+        Dim b As Byte() = File.ReadAllBytes(pPath)
+        Using w As New BinaryWriter(File.Create(pPath))
+            w.Write(b, 0, 4) : w.Write(b.Length - 8 + 2 + 14) : w.Write(b, 8, 8) : w.Write(18) : w.Write(b, 20, 16) : w.Write(CShort(0))
+            w.Write("LIST".ToCharArray) : w.Write(5) : w.Write("INFOx".ToCharArray) : w.Write(CByte(0))
+            w.Write(b, 36, b.Length - 36)
+        End Using
+        Return pPath
+    End Function
+
     ''' <summary>The note numbers of a MIDI file's note-on events, in order.</summary>
     Public Function MidiNotes(ByVal pPath As String) As List(Of Integer)
         Dim b As Byte() = File.ReadAllBytes(pPath)
@@ -73,6 +84,19 @@ Public Module Ui
     Public Function AllControls(ByVal pControl As Control) As IEnumerable(Of Control)
         Return pControl.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
+
+    ''' <summary>Runs pAction with a HisK2Lib.Config that shows no MyException dialog and writes no file.</summary>
+    Public Sub Quietly(ByVal pAction As Action)
+        Dim lCurrent As String = Environment.CurrentDirectory
+        Dim lDir As String = Directory.CreateDirectory(Path.Combine(StartupPath, "quiet")).FullName
+        File.WriteAllText(Path.Combine(lDir, "HisK2Lib.Config"), "<r><MyExceptionUI><ShowDialog>False</ShowDialog><WriteErrorMsgText>False</WriteErrorMsgText></MyExceptionUI></r>")
+        Try
+            Environment.CurrentDirectory = lDir
+            pAction()
+        Finally
+            Environment.CurrentDirectory = lCurrent
+        End Try
+    End Sub
 
     ''' <summary>Answers a MsgBox or dialog with pResult.</summary>
     Public Function Reply(ByVal pResult As DialogResult) As Action(Of Form)

@@ -15,6 +15,9 @@ Public Class HummingMidiTests
         Dim lHumming As New HummingMidi.HummingMidi
         Assert.True(lHumming.CreateMidi(MakeWav(Path.Combine(StartupPath, "hum8.wav"), 11025, 8, 1, 0, 0.5, 392, 1.2, 0, 0.6, 587.33, 1.2, 0, 0.5)))
         Assert.Equal(New Integer() {67, 74}, MidiNotes(lHumming.PathTempMidi))
+        ' A longer "fmt " chunk and a chunk before "data" are skipped.
+        Assert.True(lHumming.CreateMidi(WithExtraChunks(MakeWav(Path.Combine(StartupPath, "hum16x.wav"), 11025, 16, 1, 0, 0.5, 392, 1.2, 0, 0.6, 587.33, 1.2, 0, 0.5))))
+        Assert.Equal(New Integer() {67, 74}, MidiNotes(lHumming.PathTempMidi))
     End Sub
 
     <Fact> Public Sub CreateMidiRejectsStereoAndTooLongWaves()
@@ -55,6 +58,25 @@ Public Class HummingMidiTests
         Assert.Equal("A4", lKeys.MnemonicFromMidiIdx(69))
         Assert.Equal({0, 71}, {lKeys.GetScaleIndex(1), lKeys.GetScaleIndex(100000)})
         Assert.Equal({"C1", "B6"}, {lKeys.MnemonicFromMidiIdx(0), lKeys.MnemonicFromMidiIdx(200)})
+    End Sub
+
+    <Fact> Public Sub SmfWriterCountsEveryTrackAndAnyLengthOfConductor()
+        Dim lTracks As New List(Of HummingMidi.mCommonMIDI.TrackTag)
+        For t As Integer = 1 To 10
+            Dim p As New HummingMidi.mCommonMIDI.musicalPart With {.noteNum = CShort(60 + t), .durTick = 240, .PartPosTick = 1920, .KeyTick = 1920, .Control = "NOTEON", .velocity = 100, .lyric = ""}
+            lTracks.Add(New HummingMidi.mCommonMIDI.TrackTag With {.trackName = "T" & t, .musicalPart = New JalvaNex.Dao.ListCus(Of HummingMidi.mCommonMIDI.musicalPart) From {p}})
+        Next
+        Dim lTempos = Enumerable.Range(0, 40).Select(Function(i) New HummingMidi.TempoTag With {.postTick = i * 480, .bpm = 100 + i}).ToList
+        Dim lPath As String = Path.Combine(StartupPath, "tracks.mid")
+        Dim w As New HummingMidi.SmfWriter With {.Resolution = 480, .preMeasure = 1}
+        w.SetNormalTack(lTracks)
+        w.SaveMidi(lPath, lTempos)
+        Dim b As Byte() = File.ReadAllBytes(lPath)
+        Assert.Equal(11, b(10) * 256 + b(11))
+        Dim lConductor As Integer = b(18) << 24 Or b(19) << 16 Or b(20) << 8 Or b(21)
+        Assert.True(lConductor > 255)
+        Assert.Equal("MTrk", System.Text.Encoding.ASCII.GetString(b, 22 + lConductor, 4))
+        Assert.Equal(Enumerable.Range(61, 10), MidiNotes(lPath))
     End Sub
 
     <Fact> Public Sub HummingMidiWriteWritesAFormat1File()

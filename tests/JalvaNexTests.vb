@@ -45,6 +45,13 @@ Public Class JalvaNexTests
         Loop
         Assert.Equal({"2pear", "1plum"}, lNames)
         Assert.True(lRead.EOF)
+        ' A field picked by its attribute is set even when it is not the record's last one.
+        lDao.AddOrEdit("3")
+        lDao.Fields("Tag", "lang", "en") = "hello"
+        lDao.Fields("Tag", "lang", "ja") = "konnichiwa"
+        lDao.Fields("Tag", "lang", "en") = "hi"
+        Assert.Equal({"hi", "konnichiwa"}, CType(lDao.GetFieldsArray("Tag"), Object()))
+        Assert.Null(lDao.GetFieldsArray("Missing"))
     End Sub
 
     <Fact> Public Sub DataTableGoesToXmlAndBackToADataView()
@@ -106,6 +113,16 @@ Public Class JalvaNexTests
         Finally
             Environment.CurrentDirectory = lCurrent
         End Try
+        ' The exception's data lists a null value, and the dialog's table may hold typed columns.
+        Dim lNull As New InvalidOperationException("no value")
+        lNull.Data("Value") = DBNull.Value
+        Assert.Contains("no value", Answering(Sub(f) f.Close(), Sub() Call New ExceptionCus.MyException(, lNull).ToString()))
+        Dim lTable As New DataTable
+        lTable.Columns.Add("When", GetType(Date)).DefaultValue = #1/2/2026#
+        lTable.Rows.Add(lTable.NewRow)
+        Using lForm As New fErrorMsg With {.DataTable = lTable}
+            Assert.Equal(#1/2/2026#, lTable.Rows(0)(0))
+        End Using
     End Sub
 
     <Fact> Public Sub DataSetActReportsAServerItCannotReach()
@@ -164,6 +181,62 @@ Public Class JalvaNexTests
         Assert.False(lPage.IsError)
     End Sub
 
+    Public Class Row
+        Public Shared Calls As Integer
+        Public Property Name As String
+        Public Function Touch() As String
+            Calls += 1
+            Return ""
+        End Function
+    End Class
+
+    Public Class Indexed
+        Default Public ReadOnly Property Item(ByVal pIndex As Integer) As String
+            Get
+                Return ""
+            End Get
+        End Property
+        Public Property Name As String = "n"
+        Public Count As Integer = 3
+    End Class
+
+    ''' <summary>A template of one object name, filled with pValues in turn; the text, with "!" before it on IsError.</summary>
+    Private Shared Function Render(ByVal pLines As String, ByVal pName As String, ParamArray pValues As Object()) As String
+        Dim lTemplate As New StringTemplate.StringTemplate With {.TemplateLines = pLines, .TemlObjName = pName.Split(","c)}
+        For i As Integer = 0 To pValues.Length - 1
+            lTemplate.SetAttribute(pName.Split(","c)(i), pValues(i))
+        Next
+        Dim lText As String = Nothing
+        ' A template that loops for ever fails here instead of hanging the run.
+        Assert.True(Task.Run(Sub() lText = lTemplate.ToString).Wait(5000))
+        Return If(lTemplate.IsError, "!", "") & lText
+    End Function
+
+    <Fact> Public Sub StringTemplateLoopsFillEveryKindOfRow()
+        Assert.Equal("a;" & vbCrLf & "b;" & vbCrLf, Render("<$r>" & vbCrLf & "$r$;" & vbCrLf & "</$r>", "r", New ArrayList From {"a", "b"}))
+        Assert.Equal("end", Render("<$r>" & vbCrLf & "$r$;" & vbCrLf & "</$r>" & vbCrLf & "end", "r", CObj(New String() {})))
+        Dim lEmpty As New DataTable : lEmpty.Columns.Add("x")
+        Assert.Equal("end", Render("<$r>" & vbCrLf & "$r.x$;" & vbCrLf & "</$r>" & vbCrLf & "end", "r", lEmpty))
+        Assert.Equal("A,b,c" & vbCrLf, Render("<$r:csv>$if($r$ = a)$A$else$$r$$endif$</$r:csv>", "r", New ArrayList From {"a", "b", "c"}))
+        Row.Calls = 0
+        Assert.Equal("p" & vbCrLf & "q" & vbCrLf, Render("<$r>" & vbCrLf & "$r.Name$" & vbCrLf & "</$r>" & vbCrLf, "r", New Queue(New Row() {New Row With {.Name = "p"}, New Row With {.Name = "q"}})))
+        Assert.Equal(0, Row.Calls)
+    End Sub
+
+    <Fact> Public Sub StringTemplateResolvesNestedIfsAndObjectsWithIndexers()
+        Assert.Equal("D", Render("$if($x$ = 1)$A$if($y$ = 2)$B$endif$C$endif$D", "x,y", "0", "2"))
+        Assert.Equal("ABCD", Render("$if($x$ = 1)$A$if($y$ = 2)$B$endif$C$endif$D", "x,y", "1", "2"))
+        Assert.Equal("n 3", Render("$o.Name$ $o.Count$", "o", New Indexed))
+    End Sub
+
+    <Fact> Public Sub StringTemplateFlagsMalformedTemplates()
+        Quietly(Sub()
+                    Assert.Equal("!", Render("<$r>" & vbCrLf & "$if($r$ = 1 = 2)$x$endif$" & vbCrLf & "</$r>" & vbCrLf, "r", New ArrayList From {"a", "b"}))
+                    Assert.Equal("!", Render("<$r> rows" & vbCrLf & "$r$" & vbCrLf & "</$r>" & vbCrLf, "r", New ArrayList From {"a"}))
+                    Assert.Equal("!", Render("<$r:csv>$r$" & vbCrLf & "</$r:csv>", "r", New ArrayList From {"a"}))
+                End Sub)
+    End Sub
+
     <Fact> Public Sub SortCusOrdersByAFieldBothWays()
         Dim lList As New Dao.ListCus(Of Sample) From {New Sample With {.Count = 2, .Name = "b"}, New Sample With {.Count = 1, .Name = "a"}, New Sample With {.Count = 2, .Name = "c"}}
         lList.SortCus("Count", Dao.eSortType.ASC)
@@ -184,6 +257,14 @@ Public Class JalvaNexTests
                 "<Record RecType=""GoMethod""><Name>MidiIndex</Name><Param>A4</Param></Record></RunClass></doc>")
             Dim lRun As New DynamicRun.DllRunFromXML With {.XmlPath = InDir("run.xml")}
             Assert.Contains("|69|", Answering(Reply(DialogResult.OK), Sub() lRun.Run()))
+            ' A String property is set as a String.
+            Call New Info.ClassMemberInfo With {.AssemblyName = "JalvaNex.dll"}.WrtXML()
+            Call New Xml.XmlIni With {.XmlPath = InDir("App.Conf")}.WrtXml("App", "conf", "Volume", "60")
+            File.WriteAllText(InDir("run.xml"), "<doc><RunClass>" &
+                "<Record RecType=""DllClass""><DllName>JalvaNex.dll</DllName><ClassName>JalvaNex.Xml.XmlIni</ClassName></Record>" &
+                "<Record RecType=""SetProperty""><Name>XmlPath</Name><Value>" & InDir("App.Conf") & "</Value></Record>" &
+                "<Record RecType=""GoMethod""><Name>ReadXml</Name><Param>conf</Param><Param>Volume</Param></Record></RunClass></doc>")
+            Assert.Contains("|60|", Answering(Reply(DialogResult.OK), Sub() lRun.Run()))
         Finally
             Environment.CurrentDirectory = lCurrent
         End Try
@@ -193,7 +274,7 @@ Public Class JalvaNexTests
         Dim e As New Info.EnumMemberInfo
         Assert.Equal(Dao.eSortType.DESC, e.GetEnumValue(Of Dao.eSortType)("DESC"))
         Assert.Equal("JalvaNex.Dao.eSortType.DESC", e.GetEnumFieldNameString(Of Dao.eSortType)(1))
-        Assert.Equal({"value__", "ASC", "DESC"}, e.GetEnumFieldNameStrings(Of Dao.eSortType)().Cast(Of String))
+        Assert.Equal({"ASC", "DESC"}, e.GetEnumFieldNameStrings(Of Dao.eSortType)().Cast(Of String))
     End Sub
 
     <Fact> Public Sub SystemInfoNamesThisMachine()
@@ -233,6 +314,9 @@ Public Class JalvaNexTests
         MakeWav(InDir("8.wav"), 8000, 8, 1, 440, 0.1)
         Assert.True(lWave.ReadWave(InDir("8.wav"), lRead))
         Assert.Equal(File.ReadAllBytes(InDir("8.wav")).Skip(44).Select(Function(b) CShort(b)), lRead)
+        lWave.WriteWave(InDir("x.wav"), lSamples)
+        Assert.True(lWave.ReadWave(WithExtraChunks(InDir("x.wav")), lRead))
+        Assert.Equal(lSamples, lRead)
     End Sub
 
     <Fact> Public Sub InterlockedCounterCountsAcrossThreads()

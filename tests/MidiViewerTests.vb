@@ -79,6 +79,52 @@ Public Class MidiViewerTests
         Assert.InRange(LoggedNoteOns().Count, 0, 1)
     End Sub
 
+    <Fact> Public Sub NotesThatOverlapBothSound()
+        CType(_View, Form).Close()
+        _Parts(1).PartPosTick = _Parts(0).PartPosTick
+        _Parts(1).posTick = _Parts(0).posTick + _Parts(0).durTick \ 2
+        Call New JalvaNex.Serial.Serialize().Serialize(_Parts, Path.Combine(StartupPath, "ListPart.obj"))
+        File.Delete(_Log)
+        Using lView As New MidiView With {.SelectWavePath = _Wav, .Tempo = 100, .PowerLimit = 200}
+            lView.Show()
+            Pump(300)
+            lView.btnPlay.PerformClick()
+            For i As Integer = 1 To 150
+                Pump(100)
+                If lView.btnPlay.Enabled Then Exit For
+            Next
+        End Using
+        Assert.Equal(_Parts.Where(Function(p) p.evpa < 200).Select(Function(p) CInt(p.noteNum)), LoggedNoteOns())
+    End Sub
+
+    <Fact> Public Sub PlaybackPagesWithinTheRoll()
+        Dim lGrid As MidiGridControl = _View.MidiGridControl1
+        Dim lDemand = Sub(pLeft As Integer) GetType(MidiGridControl).GetMethod("DemandExec", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lGrid, {CDbl(pLeft)})
+        ' The cursor passes the paging point again and again, up to the end of the roll.
+        For i As Integer = 1 To 10
+            lDemand(-lGrid.picGrid.Left + lGrid.Panel2.Width - 20)
+        Next
+        Assert.Equal(lGrid.HScrollBar1.Maximum - lGrid.HScrollBar1.LargeChange, lGrid.HScrollBar1.Value)
+        Assert.Equal(-lGrid.HScrollBar1.Value, lGrid.picGrid.Left)
+        ' A cursor left of the view brings the view back to it.
+        lDemand(10)
+        Assert.Equal(10, lGrid.HScrollBar1.Value)
+        Assert.Equal(-10, lGrid.picGrid.Left)
+    End Sub
+
+    <Fact> Public Sub TheViewerClosedWhilePlayingStopsItsCursor()
+        ' Shown and closed as PocketRecorder does: ShowDialog, then Close.
+        Dim lView As New MidiView With {.SelectWavePath = _Wav, .Tempo = 100, .PowerLimit = 200}
+        Answering(Sub(f)
+                      lView.btnPlay.PerformClick()
+                      Pump(500)
+                      f.Close()
+                  End Sub, Sub() lView.ShowDialog())
+        lView.Close()
+        Pump(1000)
+        Assert.False(CBool(Member(lView.MidiGridControl1, "_Playing")))
+    End Sub
+
     <Fact> Public Sub AClickOnTheHeaderPlaysFromThere()
         Dim lLast As ListPartCollection.CollectionClass.ListPart = _Parts(_Parts.Count - 1)
         _View.btnPlay.PerformClick()
@@ -144,6 +190,10 @@ Public Class MidiViewerTests
         Dim lRange As MidiNumRange = CType(Member(_View, "_MidiNumRange"), MidiNumRange)
         Assert.Equal(80, lRange.MaxiMidiNum)
         Assert.Contains(New HummingMidi.MusicalVoice.KeyInterval().MnemonicFromMidiIdx(80), AllControls(lRange).Select(Function(c) c.Text))
+        ' A right click on a line that was set from code leaves it there.
+        lUp.MidiNum = 90
+        Mouse(lUp, -lGrid.picGrid.Left + 20, 1, "click 3")
+        Assert.Equal(lUp.GetLineTop(90), lUp.Top)
     End Sub
 
     <Fact> Public Sub SavesTheShownNotesAsMidi()

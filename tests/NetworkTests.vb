@@ -124,7 +124,7 @@ Public Class NetworkTests
         lListener.Start()
         Dim lPuts As New List(Of String)
         Call New Threading.Thread(Sub()
-                                      For i As Integer = 1 To 6
+                                      For i As Integer = 1 To 9
                                           Dim c As Net.HttpListenerContext = lListener.GetContext()
                                           If c.Request.HttpMethod = "PUT" Then lPuts.Add(New StreamReader(c.Request.InputStream).ReadToEnd)
                                           c.Response.StatusCode = If(c.Request.HttpMethod = "PUT", 201, 404)
@@ -137,9 +137,48 @@ Public Class NetworkTests
                 lHttp.HttpFileUpLoad("http://127.0.0.1:15021/", New OpenFileDialog With {.FileName = LocalFile("up.txt", "take " & i)})
             Next
             Assert.Equal({"take 1", "take 2", "take 3"}, lPuts)
+            ' A command the server refuses (404) is reported, each time.
+            For i As Integer = 1 To 3
+                lHttp.SendRequestMsg("http://127.0.0.1:15021/", "?cmd=" & i)
+                Assert.True(lHttp.IsError)
+            Next
         Finally
             lListener.Stop()
         End Try
+    End Sub
+
+    <Fact> Public Sub HttpServerOutlivesAFailedRequestAndReportsABusyPort()
+        Quietly(Sub()
+                    Dim lServer As New HttpServer With {.Port = 15019}
+                    Dim lFailed As Boolean = False
+                    AddHandler lServer.Request_Accept, Sub(m)
+                                                           If Not lFailed Then lFailed = True : Throw New IOException("handler failed")
+                                                       End Sub
+                    lServer.StartServer()
+                    Threading.Thread.Sleep(500)
+                    Try
+                        ' A client that sends its request and leaves at once.
+                        Dim lRequest As Byte() = System.Text.Encoding.ASCII.GetBytes("GET /early HTTP/1.0" & vbCrLf & vbCrLf)
+                        Using lEarly As New Net.Sockets.TcpClient("127.0.0.1", 15019)
+                            lEarly.GetStream().Write(lRequest, 0, lRequest.Length)
+                        End Using
+                        Threading.Thread.Sleep(1000)
+                        Assert.True(lFailed)
+                        Assert.Contains("[HisK2 WebServer]", New Http().GetHtmlSource("http://127.0.0.1:15019/next"))
+                    Finally
+                        lServer.Close()
+                    End Try
+                    Dim lTaken As New Net.Sockets.TcpListener(Net.IPAddress.Any, 15024)
+                    lTaken.Start()
+                    Try
+                        Dim lBusy As New HttpServer With {.Port = 15024}
+                        lBusy.StartServer()
+                        Threading.Thread.Sleep(1000)
+                        Assert.True(lBusy.IsError)
+                    Finally
+                        lTaken.Stop()
+                    End Try
+                End Sub)
     End Sub
 
     <Fact> Public Sub ShowBrowserOpensTheUrlInTheBrowser()

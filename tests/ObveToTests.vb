@@ -43,6 +43,14 @@ Public Class ObveToTests
         Assert.Equal(1, lEvents)
         lBar.Value = 500
         Assert.Equal(100, lBar.Value)
+        ' A range that starts above zero.
+        lBar.Minimum = 100 : lBar.Maximum = 300
+        lBar.Value = 200
+        Assert.Equal(200, lBar.Value)
+        Assert.InRange(lBar.PicBar.Width, lBar.Panel1.Width \ 2 - 1, lBar.Panel1.Width \ 2)
+        lBar.StateMove = ProgressBarSlim.eStateMove.UpToDown
+        Click(lBar.PicBackBar, lBar.Panel1.Width \ 4, 5)
+        Assert.InRange(lBar.Value, 149, 150)
     End Sub
 
     <Fact> Public Sub VerticalSliderMapsItsThumbToZeroToHundred()
@@ -83,6 +91,11 @@ Public Class ObveToTests
         Assert.Equal("200", lBar.lblValue.Text)
         lBar.Value = 10
         Assert.Equal(50, lBar.Value)
+        ' A resize, as in a tool strip, keeps the value and the label.
+        lBar.Value = 200
+        lBar.Width += 60
+        Assert.Equal(200, lBar.Value, 0)
+        Assert.Equal("200", lBar.lblValue.Text)
     End Sub
 
     <Fact> Public Sub TrackBarJumpsToAClickAndMovesByDrag()
@@ -96,6 +109,9 @@ Public Class ObveToTests
         Assert.Equal(100, lBar.Value)
         lBar.Value = -5
         Assert.Equal(0, lBar.Value)
+        lBar.Value = 50
+        lBar.Width = 200
+        Assert.Equal(50, lBar.Value, 0)
     End Sub
 
     <Fact> Public Sub ScrollBarsRaiseTheScrollTypeOfEachMove()
@@ -118,6 +134,11 @@ Public Class ObveToTests
             Assert.Equal(EventType.LargeFirst, lSeen.Last.EventCusType)
             Assert.Equal(0.0, CDbl(CallByName(lBar, "Value", CallType.Get)))
             Assert.Equal(100, lSeen(3).NewValue)
+            ' A resize keeps the value where it was.
+            CallByName(lBar, "Value", CallType.Let, 50.0)
+            If TypeOf lBar Is ObveTo.VScrollBar Then lBar.Height = 250 Else lBar.Width = 250
+            Pump(50)
+            Assert.Equal(50.0, CDbl(CallByName(lBar, "Value", CallType.Get)), 0)
         Next
     End Sub
 

@@ -154,9 +154,29 @@ Public Class PocketRecorderTests
         Answering(Reply(DialogResult.OK), Sub() _Main.btnNew.PerformClick())
         Assert.False(File.Exists(_TempWav))
         Assert.True(_Main.btnRec.Enabled)
+        ' Open discards a recording, then is cancelled: the window shows that nothing is left.
+        Record(1200)
+        Dim lDiscardThenCancel As Action(Of Form) = Sub(f)
+                                                        If f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing Then f.DialogResult = DialogResult.OK Else CType(f.CancelButton, Button).PerformClick()
+                                                    End Sub
+        Answering(lDiscardThenCancel, Sub() Answering(lDiscardThenCancel, Sub() _Main.btnOpen.PerformClick()))
+        Assert.False(File.Exists(_TempWav))
+        Assert.True(_Main.btnRec.Enabled And Not _Main.btnPlay.Enabled)
+        Assert.Equal("Pocket Recorder", _Main.Text)
         Answering(TypeFileName(_Mic), Sub() _Main.btnOpen.PerformClick())
         Assert.Equal("mic.wav", _Main.lblWavName.Text)
         Assert.True(_Main.btnPlay.Enabled And Not _Main.btnSave.Enabled)
+        ' An opened file that has since gone: Play and the MIDI view say so, and the program goes on.
+        Dim lGone As String = Path.Combine(StartupPath, "gone.wav")
+        For Each lButton As ToolStripButton In {_Main.btnPlay, _Main.btnMidiViewer}
+            File.Copy(_Mic, lGone, True)
+            Answering(TypeFileName(lGone), Sub() _Main.btnOpen.PerformClick())
+            File.Delete(lGone)
+            Dim lSeen As String = Answering(Reply(DialogResult.OK), Sub() lButton.PerformClick())
+            If lButton Is _Main.btnPlay Then Assert.Contains("が存在しません", lSeen) Else Assert.Null(lSeen)
+            Assert.Equal("再生", _Main.btnPlay.Text)
+            If _Main.btnStop.Enabled Then _Main.btnStop.PerformClick()
+        Next
     End Sub
 
     <Fact> Public Sub SettingsAreKeptInTheConfig()
@@ -193,11 +213,16 @@ Public Class PocketRecorderTests
     End Sub
 
     <Fact> Public Sub HotkeysPlayPauseSeekAndChangeSpeed()
-        Record(2500)
         Dim lKey = Sub(pKeys As String)
                        Process.Start("xdotool", "key " & pKeys).WaitForExit()
                        Pump(400)
                    End Sub
+        ' While recording, the play hotkey leaves the recording alone.
+        _Main.btnRec.PerformClick()
+        Assert.Null(Answering(Reply(DialogResult.OK), Sub() lKey("shift+F8")))
+        Assert.Equal("Recording...", _Main.lblWavName.Text)
+        Pump(2100)
+        _Main.btnStop.PerformClick()
         lKey("shift+F8")
         Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
         lKey("ctrl+F9")

@@ -493,6 +493,8 @@ Public Class HttpServer
         ' This runs on its own thread, so a failure to start (port in use) is reported here.
         Try
             Call AsyncListener(vstrPathList)
+        Catch ex As System.Threading.ThreadAbortException
+            ' Close aborts this thread; that is no failure.
         Catch ex As Exception
             IsError = True
             Dim vobjMyEx As New MyException(Nothing, ex)
@@ -606,8 +608,10 @@ Public Class HttpServer
     Public Sub Close()
         runServer = False
         ' Setting runServer alone would leave the loop blocked in WaitOne until the next request,
-        ' so the thread is aborted as well, and the listener is closed so the port is freed.
+        ' so the thread is aborted as well, and the listener is stopped and closed so the port is
+        ' freed.
         t.Abort()
+        listener.Stop()
         listener.Close()
     End Sub
 
