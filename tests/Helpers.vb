@@ -85,7 +85,7 @@ Public Module Ui
         Return pControl.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
-    ''' <summary>Runs pAction with a HisK2Lib.Config that shows no MyException dialog and writes no file.</summary>
+    ''' <summary>Runs pAction in StartupPath/quiet, where a HisK2Lib.Config shows no MyException dialog and writes no file.</summary>
     Public Sub Quietly(ByVal pAction As Action)
         Dim lCurrent As String = Environment.CurrentDirectory
         Dim lDir As String = Directory.CreateDirectory(Path.Combine(StartupPath, "quiet")).FullName

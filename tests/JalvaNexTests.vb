@@ -257,8 +257,11 @@ Public Class JalvaNexTests
                 "<Record RecType=""GoMethod""><Name>MidiIndex</Name><Param>A4</Param></Record></RunClass></doc>")
             Dim lRun As New DynamicRun.DllRunFromXML With {.XmlPath = InDir("run.xml")}
             Assert.Contains("|69|", Answering(Reply(DialogResult.OK), Sub() lRun.Run()))
-            ' A String property is set as a String.
-            Call New Info.ClassMemberInfo With {.AssemblyName = "JalvaNex.dll"}.WrtXML()
+            ' A String property is set as a String (the class info as ClassMemberInfo writes it).
+            File.WriteAllText("JalvaNex.dll_ClassInfo.xml", "<JalvaNex.dll><JalvaNex_Xml_XmlIni>" &
+                "<Member Name=""XmlPath"" MemberType=""Property""><ReturnType>System.String</ReturnType></Member>" &
+                "<Member Name=""ReadXml"" MemberType=""Method""><ReturnType>System.String</ReturnType><Param Name=""pSection"">System.String</Param><Param Name=""pKey"">System.String</Param></Member>" &
+                "</JalvaNex_Xml_XmlIni></JalvaNex.dll>")
             Call New Xml.XmlIni With {.XmlPath = InDir("App.Conf")}.WrtXml("App", "conf", "Volume", "60")
             File.WriteAllText(InDir("run.xml"), "<doc><RunClass>" &
                 "<Record RecType=""DllClass""><DllName>JalvaNex.dll</DllName><ClassName>JalvaNex.Xml.XmlIni</ClassName></Record>" &

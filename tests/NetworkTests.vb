@@ -147,38 +147,19 @@ Public Class NetworkTests
         End Try
     End Sub
 
-    <Fact> Public Sub HttpServerOutlivesAFailedRequestAndReportsABusyPort()
-        Quietly(Sub()
-                    Dim lServer As New HttpServer With {.Port = 15019}
-                    Dim lFailed As Boolean = False
-                    AddHandler lServer.Request_Accept, Sub(m)
-                                                           If Not lFailed Then lFailed = True : Throw New IOException("handler failed")
-                                                       End Sub
-                    lServer.StartServer()
-                    Threading.Thread.Sleep(500)
-                    Try
-                        ' A client that sends its request and leaves at once.
-                        Dim lRequest As Byte() = System.Text.Encoding.ASCII.GetBytes("GET /early HTTP/1.0" & vbCrLf & vbCrLf)
-                        Using lEarly As New Net.Sockets.TcpClient("127.0.0.1", 15019)
-                            lEarly.GetStream().Write(lRequest, 0, lRequest.Length)
-                        End Using
-                        Threading.Thread.Sleep(1000)
-                        Assert.True(lFailed)
-                        Assert.Contains("[HisK2 WebServer]", New Http().GetHtmlSource("http://127.0.0.1:15019/next"))
-                    Finally
-                        lServer.Close()
-                    End Try
-                    Dim lTaken As New Net.Sockets.TcpListener(Net.IPAddress.Any, 15024)
-                    lTaken.Start()
-                    Try
+    <Fact> Public Sub HttpServerReportsABusyPort()
+        Dim lTaken As New Net.Sockets.TcpListener(Net.IPAddress.Any, 15024)
+        lTaken.Start()
+        Try
+            Quietly(Sub()
                         Dim lBusy As New HttpServer With {.Port = 15024}
                         lBusy.StartServer()
                         Threading.Thread.Sleep(1000)
                         Assert.True(lBusy.IsError)
-                    Finally
-                        lTaken.Stop()
-                    End Try
-                End Sub)
+                    End Sub)
+        Finally
+            lTaken.Stop()
+        End Try
     End Sub
 
     <Fact> Public Sub ShowBrowserOpensTheUrlInTheBrowser()

@@ -41,6 +41,8 @@ Public Class MidiView
     'フォームの kill の際に呼ばれる
     Private Sub MidiView_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Stop the timer before _mplay is set to Nothing, so no tick reaches the released player.
+        ' A playback still running also stops the grid's cursor, which would tick on a closed window.
+        If Me.TimerPlayer.Enabled Then MidiGridControl1.ScrollStop()
         Me.TimerPlayer.Stop()
 
         WriteConfig()
