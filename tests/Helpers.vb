@@ -23,12 +23,12 @@ Public Module Helpers
         Return pPath
     End Function
 
-    ''' <summary>Rewrites a WAV of MakeWav with an 18-byte "fmt " chunk and an odd-sized "LIST" chunk before "data".</summary>
+    ''' <summary>Rewrites a WAV of MakeWav with an 18-byte "fmt " chunk and a "LIST" chunk of 5513 bytes (and its pad byte) before "data".</summary>
     Public Function WithExtraChunks(ByVal pPath As String) As String
         Dim b As Byte() = File.ReadAllBytes(pPath)
         Using w As New BinaryWriter(File.Create(pPath))
-            w.Write(b, 0, 4) : w.Write(b.Length - 8 + 2 + 14) : w.Write(b, 8, 8) : w.Write(18) : w.Write(b, 20, 16) : w.Write(CShort(0))
-            w.Write("LIST".ToCharArray) : w.Write(5) : w.Write("INFOx".ToCharArray) : w.Write(CByte(0))
+            w.Write(b, 0, 4) : w.Write(b.Length - 8 + 2 + 8 + 5514) : w.Write(b, 8, 8) : w.Write(18) : w.Write(b, 20, 16) : w.Write(CShort(0))
+            w.Write("LIST".ToCharArray) : w.Write(5513) : w.Write("INFO".ToCharArray) : w.Write(New Byte(5509) {})
             w.Write(b, 36, b.Length - 36)
         End Using
         Return pPath

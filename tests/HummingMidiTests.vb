@@ -15,9 +15,10 @@ Public Class HummingMidiTests
         Dim lHumming As New HummingMidi.HummingMidi
         Assert.True(lHumming.CreateMidi(MakeWav(Path.Combine(StartupPath, "hum8.wav"), 11025, 8, 1, 0, 0.5, 392, 1.2, 0, 0.6, 587.33, 1.2, 0, 0.5)))
         Assert.Equal(New Integer() {67, 74}, MidiNotes(lHumming.PathTempMidi))
-        ' A longer "fmt " chunk and a chunk before "data" are skipped.
-        Assert.True(lHumming.CreateMidi(WithExtraChunks(MakeWav(Path.Combine(StartupPath, "hum16x.wav"), 11025, 16, 1, 0, 0.5, 392, 1.2, 0, 0.6, 587.33, 1.2, 0, 0.5))))
-        Assert.Equal(New Integer() {67, 74}, MidiNotes(lHumming.PathTempMidi))
+        ' A longer "fmt " chunk and a chunk before "data" are skipped: the same MIDI comes out.
+        Dim lPlain As Byte() = File.ReadAllBytes(lHumming.PathTempMidi)
+        Assert.True(lHumming.CreateMidi(WithExtraChunks(MakeWav(Path.Combine(StartupPath, "hum8x.wav"), 11025, 8, 1, 0, 0.5, 392, 1.2, 0, 0.6, 587.33, 1.2, 0, 0.5))))
+        Assert.Equal(lPlain, File.ReadAllBytes(lHumming.PathTempMidi))
     End Sub
 
     <Fact> Public Sub CreateMidiRejectsStereoAndTooLongWaves()

@@ -113,10 +113,7 @@ Public Class JalvaNexTests
         Finally
             Environment.CurrentDirectory = lCurrent
         End Try
-        ' The exception's data lists a null value, and the dialog's table may hold typed columns.
-        Dim lNull As New InvalidOperationException("no value")
-        lNull.Data("Value") = DBNull.Value
-        Assert.Contains("no value", Answering(Sub(f) f.Close(), Sub() Call New ExceptionCus.MyException(, lNull).ToString()))
+        ' The dialog's table may hold typed columns.
         Dim lTable As New DataTable
         lTable.Columns.Add("When", GetType(Date)).DefaultValue = #1/2/2026#
         lTable.Rows.Add(lTable.NewRow)

@@ -191,9 +191,9 @@ Public Class MidiViewerTests
         Assert.Equal(80, lRange.MaxiMidiNum)
         Assert.Contains(New HummingMidi.MusicalVoice.KeyInterval().MnemonicFromMidiIdx(80), AllControls(lRange).Select(Function(c) c.Text))
         ' A right click on a line that was set from code leaves it there.
-        lUp.MidiNum = 90
+        lUp.MidiNum = 110
         Mouse(lUp, -lGrid.picGrid.Left + 20, 1, "click 3")
-        Assert.Equal(lUp.GetLineTop(90), lUp.Top)
+        Assert.Equal(lUp.GetLineTop(110), lUp.Top)
     End Sub
 
     <Fact> Public Sub SavesTheShownNotesAsMidi()
