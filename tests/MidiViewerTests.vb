@@ -234,7 +234,7 @@ Public Class MidiViewerTests
         Assert.True(_View.btnMidiEditer.Enabled)
         _View.btnMidiEditer.PerformClick()
         For i As Integer = 1 To 30
-            If File.Exists(lOut) Then Exit For
+            If File.Exists(lOut) AndAlso File.ReadAllText(lOut) <> "" Then Exit For
             Pump(100)
         Next
         Assert.Equal(Path.Combine(StartupPath, "~temp.mid"), File.ReadAllText(lOut).Trim)
