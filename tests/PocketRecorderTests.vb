@@ -225,6 +225,8 @@ Public Class PocketRecorderTests
         _Main.btnStop.PerformClick()
         lKey("shift+F8")
         Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
+        ' The program sees the modifier let go, so later typing is not shifted.
+        Assert.Equal(Keys.None, Control.ModifierKeys)
         lKey("ctrl+F9")
         Assert.Equal(1.1, Player.settings.rate, 3)
         Pump(500)

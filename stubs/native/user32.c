@@ -54,7 +54,11 @@ static void *event_loop(void *arg)
         while (XPending(dpy)) {
             XEvent ev;
             XNextEvent(dpy, &ev);
-            if (ev.type == KeyPress) on_key(&ev.xkey);
+            if (ev.type != KeyPress) continue;
+            /* The grab that took the press ends at once, so the releases that follow (a modifier
+             * let go before the key, say) reach the window that has the focus. */
+            XUngrabKeyboard(dpy, ev.xkey.time);
+            on_key(&ev.xkey);
         }
         pthread_mutex_unlock(&lock);
         poll(&p, 1, 100);
