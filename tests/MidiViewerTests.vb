@@ -38,10 +38,10 @@ Public Class MidiViewerTests
             .Where(Function(m) (m.Message And &HF0) = &H90 AndAlso (m.Message >> 16) > 0).Select(Function(m) If(pTimes, m.Ms, (m.Message >> 8) And &H7F)).ToList
     End Function
 
-    Private Sub WaitIdle()
+    Private Sub WaitIdle(Optional ByVal pView As MidiView = Nothing)
         For i As Integer = 1 To 150
             Pump(100)
-            If _View.btnPlay.Enabled Then Exit For
+            If If(pView, _View).btnPlay.Enabled Then Exit For
         Next
     End Sub
 
@@ -89,10 +89,7 @@ Public Class MidiViewerTests
             lView.Show()
             Pump(300)
             lView.btnPlay.PerformClick()
-            For i As Integer = 1 To 150
-                Pump(100)
-                If lView.btnPlay.Enabled Then Exit For
-            Next
+            WaitIdle(lView)
         End Using
         Assert.Equal(_Parts.Where(Function(p) p.evpa < 200).Select(Function(p) CInt(p.noteNum)), LoggedNoteOns())
     End Sub

@@ -75,7 +75,8 @@ Public Class Http
         Catch ex As Exception
             IsError = True
             ' An error status still comes with a response, which is closed to free the connection.
-            If TypeOf ex Is System.Net.WebException AndAlso CType(ex, System.Net.WebException).Response IsNot Nothing Then CType(ex, System.Net.WebException).Response.Close()
+            Dim vWebEx As System.Net.WebException = TryCast(ex, System.Net.WebException)
+            If vWebEx IsNot Nothing AndAlso vWebEx.Response IsNot Nothing Then vWebEx.Response.Close()
             Dim vobjMyEx As New MyException("", ex)
             vobjMyEx = Nothing
         Finally
