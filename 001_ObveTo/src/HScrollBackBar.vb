@@ -85,12 +85,12 @@ Public Class HScrollBackBar
         If Me.BarColor = Color.White Then Return pImage
 
         Dim bm As Bitmap = pImage
-        Dim da, dr, dg As Short
+        Dim dr, dg, db As Short
         Dim x, y As Integer
         Dim c, c2 As System.Drawing.Color
         dr = Me.BarColor.R - 255
         dg = Me.BarColor.G - 255
-        da = Me.BarColor.B - 255
+        db = Me.BarColor.B - 255
         For x = 0 To bm.Width - 1
             For y = 0 To bm.Height - 1
                 c = bm.GetPixel(x, y)
@@ -101,7 +101,7 @@ Public Class HScrollBackBar
                     ' dr = −200, so a pixel with R = 255 and Per = 0.3 becomes 255 − 60 = 195.
                     Dim r As Short = Math.Round(c.R + dr * Per)
                     Dim g As Short = Math.Round(c.G + dg * Per)
-                    Dim a As Short = Math.Round(c.B + da * Per)
+                    Dim b As Short = Math.Round(c.B + db * Per)
 
                     ' Clamp to 0..255, because the shift can push a channel outside the byte range
                     ' Color.FromArgb accepts.
@@ -109,10 +109,10 @@ Public Class HScrollBackBar
                     If r > 255 Then r = 255
                     If g < 0 Then g = 0
                     If g > 255 Then g = 255
-                    If a < 0 Then a = 0
-                    If a > 255 Then a = 255
+                    If b < 0 Then b = 0
+                    If b > 255 Then b = 255
 
-                    c2 = Color.FromArgb(c.A, r, g, a)
+                    c2 = Color.FromArgb(c.A, r, g, b)
                     bm.SetPixel(x, y, c2)
                 End If
             Next

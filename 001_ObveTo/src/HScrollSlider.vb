@@ -141,9 +141,9 @@ Public Class HScrollSlider
 
         ' A byte minus 255 lies in -255..0, and a byte plus that lies in -255..255, both within
         ' Short.
-        Dim g As Short = BarColor.R - &HFF
-        Dim e As Short = BarColor.G - &HFF
-        Dim a As Short = BarColor.B - &HFF
+        Dim dr As Short = BarColor.R - &HFF
+        Dim dg As Short = BarColor.G - &HFF
+        Dim db As Short = BarColor.B - &HFF
 
         ' No copy is made here; the pixels of the given image are rewritten.
         Dim aBitmap As Bitmap = pImage
@@ -151,9 +151,9 @@ Public Class HScrollSlider
             For y = 0 To aBitmap.Height - 1
                 Dim aColor As Color = aBitmap.GetPixel(x, y)
                 If aColor.A <> 0 Then
-                    Dim newR As Short = aColor.R + g
-                    Dim newG As Short = aColor.G + e
-                    Dim newB As Short = aColor.B + a
+                    Dim newR As Short = aColor.R + dr
+                    Dim newG As Short = aColor.G + dg
+                    Dim newB As Short = aColor.B + db
 
                     If newR < 0 Then newR = 0
                     If newR > 255 Then newR = 255

@@ -9,7 +9,7 @@ Public Class TrackBar
     ''' <summary>
     ''' Mouse X inside the knob at press time, which is the grab point rather than a value.
     ''' </summary>
-    Private _OldValue As Integer
+    Private _OldPointX As Integer
 
     Private _Maximum As Integer = 100
     Private _Minimum As Integer = 0
@@ -154,7 +154,7 @@ Public Class TrackBar
     Private Sub PicSlider_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSlider.MouseDown
         ' Any button arms the drag, but MouseMove acts only on the left one.
         _MouseDownEvent = True
-        _OldValue = e.X
+        _OldPointX = e.X
         ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
     End Sub
 
@@ -166,10 +166,10 @@ Public Class TrackBar
         If Not _MouseDownEvent Then Return
 
         Dim lDiff As Integer
-        Dim lNewValue As Integer = e.X
+        Dim lCurrentPointX As Integer = e.X
         ' e.X is relative to the knob, which follows the cursor, so the grab point stays fixed and
         ' each move yields only the distance since the last one.
-        lDiff = lNewValue - _OldValue
+        lDiff = lCurrentPointX - _OldPointX
 
         MoveSlider(lDiff)
     End Sub

@@ -6,7 +6,7 @@ Public Class TrackBarAddOnVal
     Public Event ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
     Private _MouseDownEvent As Boolean = False
-    Private _OldValue As Integer
+    Private _OldPointX As Integer
 
     Private _Maximum As Integer = 100
     Private _Minimum As Integer = 0
@@ -19,7 +19,7 @@ Public Class TrackBarAddOnVal
         InitializeComponent()
     End Sub
 
-    Private Sub TrackBar_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub TrackBarAddOnVal_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Height is fixed to fit the 17 pixel knob and the 18 pixel label.
         Me.Height = 22
         picBackBar.Left = lblValue.Width
@@ -137,7 +137,7 @@ Public Class TrackBarAddOnVal
         ' Only the left button arms the drag.
         If e.Button <> System.Windows.Forms.MouseButtons.Left Then Return
         _MouseDownEvent = True
-        _OldValue = e.X
+        _OldPointX = e.X
         ToolTipVal.ShowTip(Value.ToString("#0"), picTipDmy)
     End Sub
 
@@ -149,10 +149,10 @@ Public Class TrackBarAddOnVal
         If e.Button <> System.Windows.Forms.MouseButtons.Left Then Return
         If Not _MouseDownEvent Then Return
 
-        Dim lNewValue As Integer = e.X
+        Dim lCurrentPointX As Integer = e.X
         ' e.X is relative to the moving knob, so the grab point stays fixed and each move yields
         ' only the distance since the last one.
-        Dim lDiff As Integer = lNewValue - _OldValue
+        Dim lDiff As Integer = lCurrentPointX - _OldPointX
 
         MoveSlider(lDiff)
     End Sub

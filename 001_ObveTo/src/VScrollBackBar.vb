@@ -86,22 +86,22 @@ Public Class VScrollBackBar
         Me._img_Bar1_C = My.Resources.VBar1_C
         Me._img_Bar2_C = My.Resources.VBar2_C
 
-        Me._img_Bar1 = CType(ChangeColor(_img_Bar1), Image)
-        Me._img_Bar2 = CType(ChangeColor(_img_Bar2), Image)
+        Me._img_Bar1 = ChangeColor(_img_Bar1)
+        Me._img_Bar2 = ChangeColor(_img_Bar2)
         ' The track is tinted at 30% strength, so it stays lighter than the end caps.
-        Me._img_BarLine = CType(ChangeColor(_img_BarLine, 0.3), Image)
+        Me._img_BarLine = ChangeColor(_img_BarLine, 0.3)
 
-        Me._img_Bar1_C = CType(ChangeColor(_img_Bar1_C), Image)
-        Me._img_Bar2_C = CType(ChangeColor(_img_Bar2_C), Image)
+        Me._img_Bar1_C = ChangeColor(_img_Bar1_C)
+        Me._img_Bar2_C = ChangeColor(_img_Bar2_C)
 
         Me._Bar1.BackgroundImage = Me._img_Bar1
         Me._Bar2.BackgroundImage = Me._img_Bar2
         Me._BarLine.BackgroundImage = Me._img_BarLine
     End Sub
 
-    Private Function ChangeColor(ByVal pImage As Image, Optional ByVal Per As Single = 1) As Object
-        Dim pBitmap As Bitmap
-        Dim pColor As Color
+    Private Function ChangeColor(ByVal pImage As Image, Optional ByVal Per As Single = 1) As Image
+        Dim lBitmap As Bitmap
+        Dim lColor As Color
 
         ' 颜色
         Dim R As Int16
@@ -122,7 +122,7 @@ Public Class VScrollBackBar
         End If
 
 
-        pBitmap = pImage
+        lBitmap = pImage
 
         ' 计算颜色改变量
         CR = Me.BarColor.R - 255
@@ -130,20 +130,20 @@ Public Class VScrollBackBar
         CB = Me.BarColor.B - 255
 
         ' 循环改变颜色
-        For XX = 0 To pBitmap.Width - 1
-            For YY = 0 To pBitmap.Height - 1
+        For XX = 0 To lBitmap.Width - 1
+            For YY = 0 To lBitmap.Height - 1
                 ' 像素颜色
-                pColor = pBitmap.GetPixel(XX, YY)
+                lColor = lBitmap.GetPixel(XX, YY)
 
                 ' 跳过透明点
-                If pColor.A = 0 Then
+                If lColor.A = 0 Then
                     GoTo LNext
                 End If
 
                 ' 计算新颜色
-                R = pColor.R + CR * Per
-                G = pColor.G + CG * Per
-                B = pColor.B + CB * Per
+                R = lColor.R + CR * Per
+                G = lColor.G + CG * Per
+                B = lColor.B + CB * Per
 
 
                 ' 判断范围
@@ -155,13 +155,13 @@ Public Class VScrollBackBar
                 If B > 255 Then B = 255
 
                 ' 设置新颜色
-                pColor = Color.FromArgb(pColor.A, R, G, B)
-                pBitmap.SetPixel(XX, YY, pColor)
+                lColor = Color.FromArgb(lColor.A, R, G, B)
+                lBitmap.SetPixel(XX, YY, lColor)
 LNext:
             Next
         Next
 
-        Return pBitmap
+        Return lBitmap
 
     End Function
 

@@ -85,9 +85,9 @@ Public Class VScrollBar
     Private Sub _Slider_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles _Slider.MouseMove
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If Not _Slider_MouseCapture Then Exit Sub
-            Dim pPointY As Integer = e.Y
-            Dim Diff As Integer = pPointY - _OldPointY
-            Call Me.MoveSlider(Diff)
+            Dim lCurrentPointY As Integer = e.Y
+            Dim lDiffY As Integer = lCurrentPointY - _OldPointY
+            Call Me.MoveSlider(lDiffY)
         End If
 
     End Sub

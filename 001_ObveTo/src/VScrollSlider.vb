@@ -127,8 +127,6 @@ Public Class VScrollSlider
         ' With white every offset would be zero, so the picture is returned as it is.
         If BarColor = Color.White Then
             Return pImage
-        Else
-
         End If
 
         ' The picture must be a Bitmap, or this cast throws.

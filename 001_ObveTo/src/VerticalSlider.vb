@@ -45,7 +45,7 @@ Public Class VerticalSlider
             bMove = 1.13
             ' The result is truncated: value 50 gives Int(126 - 56.5) = 69, which reads back as
             ' 50. The ends map exactly to 126 and 13.
-            Me.PicSlider.Top = Int(126 - (Value * bMove))
+            Me.PicSlider.Top = Int(TOP_MAX - (Value * bMove))
             Me.PicTipDmy.Top = Me.PicSlider.Top
             'イベントを発生させる
             RaiseEvent ValueChanged(Me, New System.EventArgs())
