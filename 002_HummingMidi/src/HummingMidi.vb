@@ -26,7 +26,7 @@ Public Class HummingMidi
         Dim SamplesPerSec As Int32
         Dim AvgBytesPerSec As Int32
         Dim BlockSize As Int16
-        Dim BitPerSec As Int16
+        Dim BitsPerSample As Int16
         Dim sData As String
         Dim DataSize As Int32
     End Structure
@@ -42,7 +42,7 @@ Public Class HummingMidi
         Dim SamplesPerSec() As Byte
         Dim AvgBytesPerSec() As Byte
         Dim BlockSize() As Byte
-        Dim BitPerSec() As Byte
+        Dim BitsPerSample() As Byte
         Dim sData() As Byte
         Dim DataSize() As Byte
         Dim Data() As Byte
@@ -58,7 +58,7 @@ Public Class HummingMidi
             Me.SamplesPerSec = New Byte(3) {}
             Me.AvgBytesPerSec = New Byte(3) {}
             Me.BlockSize = New Byte(1) {}
-            Me.BitPerSec = New Byte(1) {}
+            Me.BitsPerSample = New Byte(1) {}
             Me.sData = New Byte(3) {}
             Me.DataSize = New Byte(3) {}
         End Sub
@@ -81,7 +81,7 @@ Public Class HummingMidi
         Me._MoveMax = Nothing
         Me._FftJit = Nothing
         Me._FftWork = Nothing
-        Me._FttDone = Nothing
+        Me._FftDone = Nothing
         Me._FftList = Nothing
         Me._FftListSum = Nothing
         Me._PartList = Nothing
@@ -108,7 +108,7 @@ Public Class HummingMidi
     Private _Timer As Threading.Timer
     Private _ThreadMax As Int32 = 0
     Private _FftWork() As Threading.WaitCallback
-    Private _FttDone() As Boolean
+    Private _FftDone() As Boolean
     Private _FftList() As ListCus(Of fft)
     Private _FftListSum() As ListCus(Of fftSum)
     Private _FftListSumSel As New ListCus(Of fftSum)
@@ -333,7 +333,7 @@ Public Class HummingMidi
         ms.Read(whb.SamplesPerSec, cntReadByte, whb.SamplesPerSec.Length)
         ms.Read(whb.AvgBytesPerSec, cntReadByte, whb.AvgBytesPerSec.Length)
         ms.Read(whb.BlockSize, cntReadByte, whb.BlockSize.Length)
-        ms.Read(whb.BitPerSec, cntReadByte, whb.BitPerSec.Length)
+        ms.Read(whb.BitsPerSample, cntReadByte, whb.BitsPerSample.Length)
         ms.Seek(BitConverter.ToInt32(whb.FmtSize, 0) - 16, SeekOrigin.Current)
         ms.Read(whb.sData, cntReadByte, whb.sData.Length)
         ms.Read(whb.DataSize, cntReadByte, whb.DataSize.Length)
@@ -366,7 +366,7 @@ Public Class HummingMidi
         wh.SamplesPerSec = BitConverter.ToInt32(whb.SamplesPerSec, 0)
         wh.AvgBytesPerSec = BitConverter.ToInt32(whb.AvgBytesPerSec, 0)
         wh.BlockSize = BitConverter.ToInt16(whb.BlockSize, 0)
-        wh.BitPerSec = BitConverter.ToInt16(whb.BitPerSec, 0)
+        wh.BitsPerSample = BitConverter.ToInt16(whb.BitsPerSample, 0)
         wh.sData = Encoding.UTF8.GetString(whb.sData)
         wh.DataSize = BufferSize
 
@@ -384,7 +384,7 @@ Public Class HummingMidi
         Dim pow16 As Int32      'データ数を2の冪数に補正(16対応)
         Dim j As Int32 = 0
         Dim l As Int32 = 0
-        Select Case wh.BitPerSec
+        Select Case wh.BitsPerSample
             Case 8 ' 8ビットPCM
                 ' l is the last sample index: 88,200 bytes of 16-bit data give 44,100 samples and
                 ' l = 44,099.
@@ -402,12 +402,12 @@ Public Class HummingMidi
 
         Dim data() As Byte = Nothing    '分析データ１
         Dim data16() As Short = Nothing '分析データ16bit対応
-        Dim _BufferSize As Integer = 0
-        _BufferSize = Marshal.SizeOf(whb.Data(0)) * whb.Data.Length
-        Dim bufferP As IntPtr = Marshal.AllocHGlobal(_BufferSize)
+        Dim allocSize As Integer = 0
+        allocSize = Marshal.SizeOf(whb.Data(0)) * whb.Data.Length
+        Dim bufferP As IntPtr = Marshal.AllocHGlobal(allocSize)
 
         Marshal.Copy(whb.Data, 0, bufferP, whb.Data.Length)
-        Select Case wh.BitPerSec
+        Select Case wh.BitsPerSample
             Case 8 ' 8ビットPCM
                 ReDim data(l)
                 Marshal.Copy(bufferP, data, 0, data.Length)
@@ -469,10 +469,10 @@ Public Class HummingMidi
         Select Case pTryNo
             Case 1
                 Me._PartList.Clear()
-                crt = 30
+                crt = NOTE_LOW_LIMIT
             Case 2
                 Me._PartListRt.Clear()
-                crt = 60
+                crt = NOTE_LOW_LIMIT2
         End Select
 
         ' _Onpu16Base is Int32, so 5512.5 at 44,100 Hz is stored as 5512 (round half to even).
@@ -668,13 +668,10 @@ Public Class HummingMidi
             Me._ThreadMax = 1 '1スレッド
         End If
 
-        '数に奇数が来た場合、切り捨て
-        Dim qLen As Int32 = Int(Me._Onpu16B / 2)
-
         ' Slot 0 of these arrays gets no worker; _FftListSum(0) receives the merged results in
         ' EditMidiOnFFT_Split.
         Dim pp(Me._ThreadMax) As PListPos
-        ReDim Me._FftWork(Me._ThreadMax), Me._FttDone(Me._ThreadMax)
+        ReDim Me._FftWork(Me._ThreadMax), Me._FftDone(Me._ThreadMax)
         ReDim Me._FftList(Me._ThreadMax), Me._FftListSum(Me._ThreadMax)
         For i As Int16 = 0 To Me._ThreadMax
             Me._FftListSum(i) = New ListCus(Of fftSum)
@@ -684,21 +681,19 @@ Public Class HummingMidi
         ' rest. For example, 21 notes on 8 threads give threads 1 to 7 two notes each (0 to 13)
         ' and thread 8 the seven notes 14 to 20.
         Dim len As Int32 = Int(Me._PartListRtMarge.Count / Me._ThreadMax)
-        Dim ppIdx As Int32
         For i As Short = 1 To Me._ThreadMax
             Me._FftList(i) = New ListCus(Of fft)
-            Me._FttDone(i) = False
-            ppIdx = i
-            pp(ppIdx).ThreadNo = i
+            Me._FftDone(i) = False
+            pp(i).ThreadNo = i
             If i = 1 Then
-                pp(ppIdx).StartIdx = 0
+                pp(i).StartIdx = 0
             Else
-                pp(ppIdx).StartIdx = pp(i - 1).EndIdx + 1
+                pp(i).StartIdx = pp(i - 1).EndIdx + 1
             End If
             If i = Me._ThreadMax Then
-                pp(ppIdx).EndIdx = Me._PartListRtMarge.Count - 1
+                pp(i).EndIdx = Me._PartListRtMarge.Count - 1
             Else
-                pp(ppIdx).EndIdx = pp(ppIdx).StartIdx + len - 1
+                pp(i).EndIdx = pp(i).StartIdx + len - 1
             End If
             Me._FftWork(i) = New Threading.WaitCallback(AddressOf Me.EditMidiOnFFT_Multi)
             ' Each worker gets its own boxed copy of its PListPos. UnsafeQueueUserWorkItem does
@@ -779,7 +774,7 @@ Public Class HummingMidi
                 For Each ff In Me._FftList(p.ThreadNo)
                     ' Only the current note's frames count, so each note retries until it has a
                     ' frame above C2 of its own.
-                    If ff.NoteIdx = part.NoteIdx AndAlso ff.hz > mi.scale(mi.IndexFromMnemonic("C2")) Then
+                    If ff.NoteIdx = part.NoteIdx AndAlso ff.hz > mi.scale(mi.IndexFromMnemonic(START_NOTE_NAME)) Then
                         crtHz = True
                         If tryNo = 1 Then Debug.Print("リトライ 1回目でHz取得 -- " & part.NoteIdx)
                         If tryNo = 2 Then Debug.Print("リトライ 2回目でHz取得 -- " & part.NoteIdx)
@@ -798,7 +793,7 @@ Public Class HummingMidi
         Next
         '----------------------------------
 
-        Me._FttDone(p.ThreadNo) = True
+        Me._FftDone(p.ThreadNo) = True
         Debug.Print(Now & " -- EditMidiOnFFT_Multi end : ThreadNo=" & p.ThreadNo)
     End Sub
 
@@ -834,7 +829,6 @@ Public Class HummingMidi
     ''' evpa are summed here and divided by NoteCnt in EditMidiOnFFT_Split.
     ''' </summary>
     Private Sub EditMidiOnFFT_Sum(ByVal pThreadNo As Short)
-        Dim lastNoteIdx As Int32 = 0
         Me._FftList(pThreadNo).SortCus("Bidx", eSortType.Asc)
 
         For Each ff As fft In Me._FftList(pThreadNo)
@@ -842,12 +836,12 @@ Public Class HummingMidi
             Dim realKey As String = mi.Mnemonic(idx)
 
             Dim crt As Boolean = False
-            If _WaveHeader.BitPerSec = 16 Then
+            If _WaveHeader.BitsPerSample = 16 Then
                 If ff.power > -100 Then crt = True
-            ElseIf _WaveHeader.BitPerSec = 8 Then
+            ElseIf _WaveHeader.BitsPerSample = 8 Then
                 If ff.power > -100 Then crt = True
             End If
-            If crt = True AndAlso realKey <> "C2" Then    '最低レベル以上であれば
+            If crt = True AndAlso realKey <> START_NOTE_NAME Then    '最低レベル以上であれば
 
                 '補正キー
                 Dim realKeyH As String = ""
@@ -882,7 +876,6 @@ Public Class HummingMidi
             Else
                 '音無し
             End If
-            lastNoteIdx += 1
         Next
     End Sub
 
@@ -920,7 +913,7 @@ Public Class HummingMidi
             Dim lastIdx As Int16 = -1
             Dim fftS2 As fftSum
             Dim chkDurTick As Int32
-            Dim idxOk As Int16 = 0
+            Dim velocity As Int16 = 0
             ' This loop repeatedly drops the first pitch whose share of durTick falls below 30
             ' ticks, then recomputes shares on the smaller total. With durTick 480 and counts 20
             ' and 1, the second gets Int(480 / 21) = 22 and is removed, leaving the first with all
@@ -956,16 +949,15 @@ Public Class HummingMidi
                 ' pieces can end a few ticks before the note does. Counts 2 and 1 of 480 give 320
                 ' and 160.
                 durSum = Int(p.durTick * (fftS4.NoteCnt / noteSumCnt))
-                ' idxOk carries the velocity taken from the group's average power.
-                idxOk = Me.GetVelocity(fftS4.Power / fftS4.NoteCnt)
+                velocity = Me.GetVelocity(fftS4.Power / fftS4.NoteCnt)
                 Dim e As Double = fftS4.evpa / fftS4.NoteCnt
                 ' _PartListSp gets only groups with average evpa below PowerLimit and a key from
                 ' MiniMidiNum up to MaxiMidiNum - 1. _PartListAll keeps all of them, so
                 ' CreateMidiFromCollection can refilter with other limits.
                 If e < PowerLimit AndAlso noteIdx >= MiniMidiNum AndAlso noteIdx < MaxiMidiNum Then
-                    Me.SetMidi(p.ByteIdx, p.NoteIdx, noteIdx, bidx, durSum, Me._PartListSp, idxOk, e)
+                    Me.SetMidi(p.ByteIdx, p.NoteIdx, noteIdx, bidx, durSum, Me._PartListSp, velocity, e)
                 End If
-                Me.SetMidi(p.ByteIdx, p.NoteIdx, noteIdx, bidx, durSum, Me._PartListAll, idxOk, e)
+                Me.SetMidi(p.ByteIdx, p.NoteIdx, noteIdx, bidx, durSum, Me._PartListAll, velocity, e)
             Next
         Next
         Me.ListPartToCollection()
@@ -1094,7 +1086,7 @@ Public Class HummingMidi
         ' _ThreadMax then and the IsError branch is the only way out.
         Dim chkCount As Int16 = 0
         For idx As Int16 = 1 To Me._ThreadMax
-            If Me._FttDone(idx) = True Then
+            If Me._FftDone(idx) = True Then
                 chkCount += 1
                 Me._FftWork(idx) = Nothing
             End If
@@ -1327,7 +1319,7 @@ Public Class HummingMidi
         Debug.Print("SamplesPerSec={0}", wh.SamplesPerSec)
         Debug.Print("AvgBytesPerSec={0}", wh.AvgBytesPerSec)
         Debug.Print("BlockSize={0}", wh.BlockSize)
-        Debug.Print("BitPerSec={0}", wh.BitPerSec)
+        Debug.Print("BitsPerSample={0}", wh.BitsPerSample)
         Debug.Print("sData={0}", wh.sData)
         Debug.Print("DataSize={0}", wh.DataSize)
     End Sub

@@ -21,7 +21,7 @@ Public Class HummingMidiWrite
     Private _TrackList As List(Of mCommonMIDI.TrackTag)
 
     Private _PartList As JalvaNex.Dao.ListCus(Of mCommonMIDI.musicalPart)
-    Private _temp As Integer
+    Private _Tempo As Integer
     Private _ProgramNo As Int16 = 1
     Public Sub Close()
 
@@ -31,11 +31,11 @@ Public Class HummingMidiWrite
         _PartList = Nothing
     End Sub
 
-    Public Sub HummToMidi(ByVal pPathMidi As String, ByVal pPartList As JalvaNex.Dao.ListCus(Of mCommonMIDI.musicalPart), ByVal ptemp As Integer)
+    Public Sub HummToMidi(ByVal pPathMidi As String, ByVal pPartList As JalvaNex.Dao.ListCus(Of mCommonMIDI.musicalPart), ByVal pTempo As Integer)
 
 
         Dim smfWrite As New SmfWriter
-        _temp = ptemp
+        _Tempo = pTempo
         SetTempo()
         SetTrack(pPartList)
 
@@ -58,8 +58,6 @@ Public Class HummingMidiWrite
 
     End Sub
     Private Sub SetTrack(ByVal pPartList As JalvaNex.Dao.ListCus(Of mCommonMIDI.musicalPart))
-        Dim eEnum As New JalvaNex.Info.EnumMemberInfo
-
         _TrackList = New List(Of mCommonMIDI.TrackTag)
 
         ' TrackTag is a structure: fields can be set on Nothing, and Add stores a copy, so later
@@ -83,7 +81,7 @@ Public Class HummingMidiWrite
 
         ' One tempo at tick 0 for the whole piece.
         tempo.postTick = 0
-        tempo.bpm = _temp
+        tempo.bpm = _Tempo
         _tempoList.Add(tempo)
 
     End Sub

@@ -65,8 +65,7 @@ Public Class SmfWriter
     ''' </summary>
     Public Sub SetNormalTack(ByVal pTracklist As Object)
 
-        Dim trackList As New List(Of mCommonMIDI.TrackTag)
-        trackList = CType(pTracklist, List(Of mCommonMIDI.TrackTag))
+        Dim trackList As List(Of mCommonMIDI.TrackTag) = CType(pTracklist, List(Of mCommonMIDI.TrackTag))
         Dim eEnum As New JalvaNex.Info.EnumMemberInfo
 
 
@@ -84,7 +83,7 @@ Public Class SmfWriter
             msNote.Write(dat, _offset, dat.Length)
 
             ' ProgramNo is 1-based: 1 writes C0 00, and 0 makes CByte overflow.
-            Dim porg As Byte = CByte(Int32.Parse(Hex(ProgramNo - 1), Globalization.NumberStyles.HexNumber))
+            Dim porg As Byte = CByte(ProgramNo - 1)
             dat = New Byte(2) {0, &HC0, porg}
             msNote.Write(dat, _offset, dat.Length)
 
@@ -108,7 +107,7 @@ Public Class SmfWriter
                     Case "PIT"
                         Call SetPIT(msNote, GetDelta(startTick, offsetDelta), part.AttrVal)
                     Case "NOTEON"
-                        Call NoteOn(msNote, GetDelta(startTick, offsetDelta, CType(part.NoteIdx, Integer)), part.noteNum, part.velocity)
+                        Call NoteOn(msNote, GetDelta(startTick, offsetDelta, part.NoteIdx), part.noteNum, part.velocity)
                         ' Zero delta places the lyric at the same tick as its note on.
                         Call SetLyrics(msNote, GetDelta(0, 0), part.lyric)
                         ' Measuring from the note start makes the note off delta equal durTick.
@@ -128,7 +127,7 @@ Public Class SmfWriter
             msNote.Write(dat, _offset, dat.Length)
 
             ' 各トラックのサイズを格納
-            Dim TrackSize As Integer = Int32.Parse(Hex(msNote.Length), Globalization.NumberStyles.HexNumber)
+            Dim TrackSize As Integer = CInt(msNote.Length)
             Dim TrackSizeArray() As Byte = BitConverter.GetBytes(TrackSize)
             If BitConverter.IsLittleEndian Then TrackSizeArray = ReverseBytes(TrackSizeArray) 'バイト配列順序反転
             With _MsNTrack
@@ -241,7 +240,7 @@ Public Class SmfWriter
         End If
 
 
-        Dim value As Integer = CInt(Int64.Parse(Hex(pPosTick - pPosTick_Bef), Globalization.NumberStyles.HexNumber))
+        Dim value As Integer = CInt(pPosTick - pPosTick_Bef)
 
         Do
             If value <= &H7F Then
@@ -255,8 +254,8 @@ Public Class SmfWriter
 
 
         ' Copy only the written bytes; GetBuffer may carry unused capacity.
-        Dim deltaBuf() As Byte = CType(Array.CreateInstance(GetType(Byte), msDelta.Length), Byte())
-        Array.Copy(CType(msDelta.GetBuffer(), Array), CType(deltaBuf, Array), msDelta.Length)
+        Dim deltaBuf(CInt(msDelta.Length) - 1) As Byte
+        Array.Copy(msDelta.GetBuffer(), deltaBuf, msDelta.Length)
         ' Seven-bit groups were collected least significant first; the file needs most significant
         ' first.
         deltaBuf = ReverseBytes(deltaBuf) 'バイト配列順序反転
@@ -275,13 +274,11 @@ Public Class SmfWriter
 
         Dim ComBinBuf() As Byte = {&HFF, &H51, &H3}
 
-        Dim hexValue As Integer = 0
         ' Microseconds per quarter note: 120 bpm gives 500000 (07 A1 20). Tempo must be at least 4
         ' bpm for the value to fit three bytes.
-        Dim HexSpping As String = Hex(60000000 / pTempo)
-        hexValue = Int32.Parse(HexSpping, Globalization.NumberStyles.HexNumber)
+        Dim microSecPerQuarter As Integer = CInt(60000000 / pTempo)
 
-        Dim TempoArray() As Byte = BitConverter.GetBytes(hexValue)
+        Dim TempoArray() As Byte = BitConverter.GetBytes(microSecPerQuarter)
         If BitConverter.IsLittleEndian Then TempoArray = ReverseBytes(TempoArray) 'バイト配列順序反転
 
         msNote.Write(pDelta, 0, pDelta.Length)
@@ -296,7 +293,6 @@ Public Class SmfWriter
         ' Pitch bend is centred on 8192: pVal -8192 to 8191 maps to 0 to 16383; pVal 0 writes E0
         ' 00 40, low seven bits first.
         Dim buf As Short = CType(pVal + 8192, Int16)
-        buf = Int16.Parse(Hex(buf), Globalization.NumberStyles.HexNumber)
         Dim dat1 As Byte = CType((buf >> 7) And &H7F, Byte)
         Dim dat2 As Byte = CType(buf And &H7F, Byte)
         Dim dat As Byte() = {&HE0, dat2, dat1}
@@ -308,8 +304,8 @@ Public Class SmfWriter
 
     Private Sub SetCC(ByVal msNote As System.IO.MemoryStream, ByVal pDelta() As Byte, ByVal pCC As mCommonMIDI.eCC, ByVal pVal As Int16)
 
-        Dim cc As Short = Int16.Parse(Hex(pCC), Globalization.NumberStyles.HexNumber)
-        Dim val2 As Short = Int16.Parse(Hex(pVal), Globalization.NumberStyles.HexNumber)
+        Dim cc As Short = pCC
+        Dim val2 As Short = pVal
 
         ' Status B0 is control change on channel 1; all channel events here use that channel.
         Dim dat() As Byte = {&HB0, CType(cc, Byte), CType(val2, Byte)} 'コントロールチェンジ
@@ -356,7 +352,7 @@ Public Class SmfWriter
     'ベロシティー
     Private Sub SetDYN(ByVal msNote As System.IO.MemoryStream, ByVal pDelta() As Byte, ByVal pVelocity As Int16)
 
-        Dim velocity As Short = Int16.Parse(Hex(pVelocity), Globalization.NumberStyles.HexNumber)
+        Dim velocity As Short = pVelocity
 
         ' Controller 11 (expression).
         Dim dat() As Byte = {&HB0, &HB, CType(velocity, Byte)} 'コントロールチェンジ
@@ -368,15 +364,15 @@ Public Class SmfWriter
     End Sub
 
     Private Sub NoteOn(ByVal msNote As System.IO.MemoryStream, ByVal pDelta() As Byte, ByVal pNoteNo As Int16, ByVal pVelocity As Int16)
-        Dim noteNo As Short = Int16.Parse(Hex(pNoteNo), Globalization.NumberStyles.HexNumber)
-        Dim velocity As Short = Int16.Parse(Hex(pVelocity), Globalization.NumberStyles.HexNumber)
+        Dim noteNo As Short = pNoteNo
+        Dim velocity As Short = pVelocity
         Dim dat() As Byte = {&H90, CType(noteNo, Byte), CType(velocity, Byte)}
         msNote.Write(pDelta, _offset, pDelta.Length)
         msNote.Write(dat, _offset, dat.Length)
     End Sub
 
     Private Sub NoteOff(ByVal msNote As System.IO.MemoryStream, ByVal pDelta() As Byte, ByVal pNoteNo As Int16)
-        Dim noteNo As Short = Int16.Parse(Hex(pNoteNo), Globalization.NumberStyles.HexNumber)
+        Dim noteNo As Short = pNoteNo
         Dim dat() As Byte = {&H80, CType(noteNo, Byte), 0}
         msNote.Write(pDelta, _offset, pDelta.Length)
         msNote.Write(dat, _offset, dat.Length)

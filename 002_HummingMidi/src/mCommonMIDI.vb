@@ -1,16 +1,8 @@
-''' <summary>
-''' A second TempoTag with the same fields is nested in mCommonMIDI. The two are distinct types
-''' and do not convert to each other.
-''' </summary>
 Public Structure TempoTag
     Public postTick As Long
     Public bpm As Integer
 End Structure
 Public Module mCommonMIDI
-    Public Structure TempoTag
-        Public postTick As Long
-        Public bpm As Integer
-    End Structure
     Public Structure TrackTag
         Public trackName As String
         Public musicalPart As JalvaNex.Dao.ListCus(Of musicalPart)

@@ -25,7 +25,7 @@ Namespace WaveFFTrans
             _Tick = samplingRate / FFtSampleSize
 
             'WaveFFTの初期値はC2から
-            FFT_START = Int(mCommon.mi.scale(mCommon.mi.IndexFromMnemonic("C2")) / _Tick)
+            FFT_START = Int(mCommon.mi.scale(mCommon.mi.IndexFromMnemonic(START_NOTE_NAME)) / _Tick)
             'WaveFFTの初期値はB6まで
             FFT_STOP = Int(mCommon.mi.scale(mCommon.mi.IndexFromMnemonic("B6")) / _Tick)
 
@@ -148,18 +148,18 @@ Namespace WaveFFTrans
             powerValue /= (FFT_STOP + lowCutPos)
             ' powerMax is an Integer, so the threshold is the mean normalized value rounded to a
             ' whole number.
-            powerMax = powerValue * 1
+            powerMax = powerValue
 
-            Dim debugface As Boolean = False
+            Dim debugOut As Boolean = False
 
             ' Calls with pIdx = -1 never write a dump.
             If DebugDataTextOut_Detail Then
-                If pIdx <> -1 Then debugface = True
+                If pIdx <> -1 Then debugOut = True
             End If
 
             ' The dump is written before the rejection test, so rejected frames are also recorded,
             ' tagged @1 for overload and @2 for silence.
-            If debugface Then
+            If debugOut Then
                 Dim sb As New StringBuilder
                 Dim flag As String = ""
                 If bMaxPowOver Then
@@ -292,7 +292,7 @@ Namespace WaveFFTrans
         ''' distances, times 100. For 0, 2, 4, 6 the mean is 3, the distances are 3, 1, 1, 3, the
         ''' RMS is about 2.24, and the result is about 134, 45, 45, 134.
         ''' </summary>
-        Public Function GetEVPA(pFffdata As Array, Optional pAverage As Long = Long.MaxValue) As Array
+        Public Function GetEVPA(pFftData As Array, Optional pAverage As Long = Long.MaxValue) As Array
             Dim ave As Long
             Dim fftData As Double
             Dim ans() As Double
@@ -301,32 +301,32 @@ Namespace WaveFFTrans
             Dim sig As Double = 0
             Dim sigData() As Double
 
-            ReDim sigData(pFffdata.Length - 1)
+            ReDim sigData(pFftData.Length - 1)
 
-            ReDim ans(pFffdata.Length - 1)
+            ReDim ans(pFftData.Length - 1)
             ave = 0
             ' Long.MaxValue means the mean is computed here. The mean is held as a Long, so it is
             ' rounded to a whole number either way.
             If pAverage = Long.MaxValue Then
-                For i As Long = 0 To pFffdata.Length - 1
-                    ave += pFffdata(i)
+                For i As Long = 0 To pFftData.Length - 1
+                    ave += pFftData(i)
                 Next i
 
-                ave /= pFffdata.Length
+                ave /= pFftData.Length
             Else
                 ave = pAverage
             End If
 
             fftData = 0
-            For i As Integer = 0 To pFffdata.Length - 1
-                fftData = pFffdata(i) - ave
+            For i As Integer = 0 To pFftData.Length - 1
+                fftData = pFftData(i) - ave
                 sigData(i) = Math.Abs(fftData)
                 sig += (sigData(i)) ^ 2
             Next i
 
-            sig /= pFffdata.Length
+            sig /= pFftData.Length
             sig = Math.Sqrt(sig)
-            For i As Integer = 0 To pFffdata.Length - 1
+            For i As Integer = 0 To pFftData.Length - 1
                 ans(i) = (sigData(i) / sig) * 100
             Next
             Erase sigData
@@ -339,15 +339,15 @@ Namespace WaveFFTrans
         ''' </summary>
         Public Function GetMaxValIdx(pArr As Array, pStartPos As Integer, pLen As Short) As Integer
             Dim pos As Integer = 0
-            Dim peakve As Double = 0
+            Dim peakVal As Double = 0
             For i As Integer = pStartPos To pStartPos + pLen - 1
                 If (i > pArr.Length - 1) Then
                     Exit For
 
                 End If
-                If pArr(i) > peakve Then
+                If pArr(i) > peakVal Then
                     pos = i
-                    peakve = pArr(i)
+                    peakVal = pArr(i)
                 End If
             Next i
             Return pos
@@ -357,19 +357,19 @@ Namespace WaveFFTrans
         ''' Uses the same window as GetMaxValIdx but returns the value, or 0 if none is above 0.
         ''' </summary>
         Public Function GetMaxVal(pArr As Array, pStartPos As Long, pLen As Short) As Double
-            Dim peakve As Double = 0
-            Dim peakve_a As Double = 0
+            Dim peakVal As Double = 0
+            Dim currentVal As Double = 0
             For i As Integer = pStartPos To pStartPos + pLen - 1
                 If (i > pArr.Length - 1) Then
                     Exit For
 
                 End If
-                peakve_a = pArr(i)
-                If (peakve_a > peakve) Then
-                    peakve = peakve_a
+                currentVal = pArr(i)
+                If (currentVal > peakVal) Then
+                    peakVal = currentVal
                 End If
             Next i
-            Return peakve
+            Return peakVal
         End Function
 
         '----------------------------------------------------
