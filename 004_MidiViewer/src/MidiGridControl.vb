@@ -552,8 +552,8 @@ Public Class MidiGridControl
 
             Select Case iCount
                 Case 1, 3, 5, 8, 10
-                    Dim BackColor As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(Color.FromArgb(232, 245, 255))
-                    pGraphics.FillRectangle(BackColor, oRectF)                              'Grid座標に色を塗る
+                    Dim oBackBrush As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(Color.FromArgb(232, 245, 255))
+                    pGraphics.FillRectangle(oBackBrush, oRectF)                              'Grid座標に色を塗る
                 Case Else
                     pGraphics.FillRectangle(Brushes.White, oRectF)                            'Grid座標に色を塗る
             End Select
@@ -623,28 +623,28 @@ Public Class MidiGridControl
         If pCallState = eCallState.Load Then
 
             '各項目のヘッダ、フッダ項目を作成する
-            Dim CreatePictureBoxMidi(Me._PartListCollection.Count) As PictureBoxMidi
+            Dim oPictureBoxMidis(Me._PartListCollection.Count) As PictureBoxMidi
 
             Me.picGrid.Controls.Clear()
 
             ' i is Short, so more than 32767 parts would overflow it.
             For i As Short = 0 To Me._PartListCollection.Count - 1
 
-                Dim iPartListCollection As ListPartCollection.CollectionClass.ListPart = Me._PartListCollection.Item(i)
+                Dim oListPart As ListPartCollection.CollectionClass.ListPart = Me._PartListCollection.Item(i)
 
-                CreatePictureBoxMidi(i) = New PictureBoxMidi
-                With CreatePictureBoxMidi(i)
-                    .Top = Me.GetNoteTop(iPartListCollection.noteNum)
-                    .Left = Me.GetNotePixel(iPartListCollection.PartPosTick + iPartListCollection.posTick)
-                    .Width = Me.GetNotePixel(iPartListCollection.durTick)
-                    .BackColor = Color.FromArgb(CType(128, Byte), CType(128, Byte), CType(255, Byte))
+                oPictureBoxMidis(i) = New PictureBoxMidi
+                With oPictureBoxMidis(i)
+                    .Top = Me.GetNoteTop(oListPart.noteNum)
+                    .Left = Me.GetNotePixel(oListPart.PartPosTick + oListPart.posTick)
+                    .Width = Me.GetNotePixel(oListPart.durTick)
+                    .BackColor = Color.FromArgb(128, 128, 255)
                     .BorderStyle = BorderStyle.FixedSingle
                     ' One pixel less than _RowHeight leaves a gap between neighbouring rows.
                     .Height = 9
-                    .evpa = iPartListCollection.evpa
-                    .NoteNum = iPartListCollection.noteNum
+                    .evpa = oListPart.evpa
+                    .NoteNum = oListPart.noteNum
                 End With
-                Me.picGrid.Controls.Add(CreatePictureBoxMidi(i))
+                Me.picGrid.Controls.Add(oPictureBoxMidis(i))
 
             Next
 
@@ -763,7 +763,7 @@ Public Class MidiGridControl
                     End If
                 Else
                     ' These are the same default colour and border that CreateNote uses.
-                    oPictureBoxMidi.BackColor = Color.FromArgb(CType(128, Byte), CType(128, Byte), CType(255, Byte))
+                    oPictureBoxMidi.BackColor = Color.FromArgb(128, 128, 255)
                     oPictureBoxMidi.BorderStyle = BorderStyle.FixedSingle
                 End If
                 oPictureBoxMidi.Refresh()
@@ -774,11 +774,11 @@ Public Class MidiGridControl
 
     Public Function GetNoteTop(ByVal pMidNum As Integer) As Integer
 
-        Const iRet As Integer = 1310
+        Const iBaseTop As Integer = 1310
 
         ' Each semitone is one 10-pixel row, with higher notes nearer the top. For example, MIDI
         ' 60 gives 1311 - 600 = 711 and MIDI 127 gives 41.
-        GetNoteTop = pMidNum * -10 + iRet + 1
+        GetNoteTop = pMidNum * -10 + iBaseTop + 1
 
     End Function
 

@@ -5,28 +5,28 @@
 ''' </summary>
 Public Class MidiPlayer
 
-    Private Declare Function midiOutOpen Lib "winmm.dll" (ByRef lphMidiOut As Integer, _
-    ByVal uDeviceID As Integer, ByVal dwCallback As Integer, _
-    ByVal dwInstance As Integer, ByVal dwFlags As Integer) As Integer
     ''' <summary>MIDIデバイスをオープンする</summary>
-    ''' <param name="lphMidiOut">[in,out] オープンするデバイスのID格納先
+    ''' <param name="lphMidiOut">[in,out] オープンするデバイスのID格納先</param>
     ''' <param name="uDeviceID">[in] デバイス指定 (-1の場合はMIDI Mapperが使用される)</param>
     ''' <param name="dwCallback">[in] コールバック関数（C言語スタイル)、ウィンドウハンドル等を指定</param>
     ''' <param name="dwInstance">[in] クライアントアプリケーション指定の情報</param>
     ''' <param name="dwFlags">[in] コールバックのタイプを示すフラグ</param>
-    ''' <returns>0：成功、30：デバイスを使用中(ビジー)<returns>
+    ''' <returns>0：成功、30：デバイスを使用中(ビジー)</returns>
     ''' <remarks></remarks>    
-    Private Declare Function midiOutShortMsg Lib "winmm.dll" (ByVal hMidiOut As Integer, ByVal dwMsg As Integer) As Integer
+    Private Declare Function midiOutOpen Lib "winmm.dll" (ByRef lphMidiOut As Integer, _
+    ByVal uDeviceID As Integer, ByVal dwCallback As Integer, _
+    ByVal dwInstance As Integer, ByVal dwFlags As Integer) As Integer
     ''' <summary>ショートメッセージをMIDI出力デバイスに送る</summary>
     ''' <param name="hMidiOut">[in] デバイスを示すハンドル</param>
     ''' <param name="dwMsg">[in] 送信するMIDIメッセージ</param>
     ''' <returns>0：成功</returns>
     ''' <remarks></remarks>
-    Private Declare Function midiOutClose Lib "winmm.dll" (ByVal hMidiOut As Integer) As Integer
+    Private Declare Function midiOutShortMsg Lib "winmm.dll" (ByVal hMidiOut As Integer, ByVal dwMsg As Integer) As Integer
     ''' <summary>MIDIデバイスをクローズする</summary>
     ''' <param name="hMidiOut">[in] クローズするデバイスを示すハンドル</param>
     ''' <returns>0：成功、25：無効ハンドル</returns>
     ''' <remarks></remarks>
+    Private Declare Function midiOutClose Lib "winmm.dll" (ByVal hMidiOut As Integer) As Integer
 
 #Region "Property"
     ''' <summary>音符情報変化時のイベントハンドラ</summary>
@@ -136,24 +136,24 @@ Public Class MidiPlayer
         Try
             ' Clearing the flag here means a Stop issued before Play starts is discarded.
             _PlayStop = False
-            Dim pStartTick As Integer = StartTick
-            Dim pSleepTime As Integer = 0
-            Dim pIdxSleep As Integer = -1
+            Dim lStartTick As Integer = StartTick
+            Dim lSleepTime As Integer = 0
+            Dim lIdxSleep As Integer = -1
             If _PlayStop = True Then Exit Sub
             'SleepTimeとindexナンバーの取得
             For i As Short = 0 To PartListCollection.Count - 1
                 Dim tempListPart As ListPartCollection.CollectionClass.ListPart = PartListCollection(i)
 
                 If _PlayStop = True Then Exit Sub
-                If pStartTick < tempListPart.PartPosTick + tempListPart.posTick Then
-                    pSleepTime = tempListPart.PartPosTick + tempListPart.posTick - pStartTick
-                    pIdxSleep = i
+                If lStartTick < tempListPart.PartPosTick + tempListPart.posTick Then
+                    lSleepTime = tempListPart.PartPosTick + tempListPart.posTick - lStartTick
+                    lIdxSleep = i
                     Exit For
                 End If
             Next
 
             'すべての音符が演奏し終わっていた場合は処理を終了
-            If pIdxSleep = -1 Then _PlayStop = True : Exit Sub
+            If lIdxSleep = -1 Then _PlayStop = True : Exit Sub
 
             If _PlayStop = True Then Exit Sub
 
@@ -163,13 +163,13 @@ Public Class MidiPlayer
             Dim lastDurTick As Integer = -1
 
 
-            If pIdxSleep >= 0 Then
+            If lIdxSleep >= 0 Then
                 'Startが一小節目でないならStart位置まで空白時間を作る
-                SleepWait(pSleepTime)
+                SleepWait(lSleepTime)
 
                 If _PlayStop = True Then Exit Sub
 
-                For i As Short = pIdxSleep To PartListCollection.Count - 1
+                For i As Short = lIdxSleep To PartListCollection.Count - 1
                     Dim tempListPart As ListPartCollection.CollectionClass.ListPart = PartListCollection(i)
 
                     If _PlayStop = True Then Exit Sub
@@ -177,8 +177,8 @@ Public Class MidiPlayer
                     ' next posTick 960 give a 240-tick wait, 300 ms at tempo 100. A note that starts
                     ' before the previous one ends gets no wait.
                     If lastPosTick >= 0 AndAlso lastPosTick + lastDurTick < tempListPart.posTick Then
-                        pSleepTime = tempListPart.posTick - (lastPosTick + lastDurTick)
-                        SleepWait(pSleepTime)
+                        lSleepTime = tempListPart.posTick - (lastPosTick + lastDurTick)
+                        SleepWait(lSleepTime)
                     End If
                     If _PlayStop = True Then Exit Sub
                     ' Raised on the thread running Play, just before the note sounds.
@@ -245,32 +245,30 @@ Public Class MidiPlayer
     ''' </summary>
     ''' <param name="pNoteNum">キーのナンバー</param>
     ''' <param name="pDurTick">演奏させる時間</param>
-    ''' <param name="PEvpa">パワー値</param>
-    Private Sub NoteOn(ByVal pNoteNum As Integer, ByVal pDurTick As Integer, ByVal PEvpa As Double)
-        Dim _Vol As Short = 127
+    ''' <param name="pEvpa">パワー値</param>
+    Private Sub NoteOn(ByVal pNoteNum As Integer, ByVal pDurTick As Integer, ByVal pEvpa As Double)
+        Dim lVol As Short = 127
         ' Sounds only if the power is below PowerLimit and MiniMidiNum <= note < MaxiMidiNum, so
         ' note MaxiMidiNum itself is silent. Otherwise the velocity is 0, which MIDI treats as
         ' note off.
-        If PEvpa < Me.PowerLimit AndAlso pNoteNum >= Me.MiniMidiNum AndAlso pNoteNum < Me.MaxiMidiNum Then
-            _Vol = CShort(127)
+        If pEvpa < Me.PowerLimit AndAlso pNoteNum >= Me.MiniMidiNum AndAlso pNoteNum < Me.MaxiMidiNum Then
+            lVol = 127
 
         Else
-            _Vol = CShort(0)
+            lVol = 0
         End If
 
         If _PlayStop = True Then Exit Sub
-        If _PlayStop = True Then Exit Sub
 
-        midiOutShortMsg(hMid, &H90S + pNoteNum * &H100S + _Vol * &H10000)
+        midiOutShortMsg(hMid, &H90S + pNoteNum * &H100S + lVol * &H10000)
 
         If _PlayStop = True Then Exit Sub
         ' Sustain, controller 64, follows the velocity: 127 holds and 0 releases.
-        midiOutShortMsg(hMid, &H40B0 + _Vol * &H10000)
+        midiOutShortMsg(hMid, &H40B0 + lVol * &H10000)
         ' Blocks for the note's duration. A Stop during it returns before the note off is sent.
         SleepWait(pDurTick)
         If _PlayStop = True Then Exit Sub
 
-        If _PlayStop = True Then Exit Sub
         ' Releases sustain before sending note off with velocity 127.
         midiOutShortMsg(hMid, &H40B0)
         If _PlayStop = True Then Exit Sub

@@ -57,19 +57,19 @@ Public Class MidiView
 
         LoadConfig()
 
-        Dim lsenInfo As New ToolStripControlHost(_MidiInfo)
-        lsenInfo.AutoSize = False
+        Dim infoHost As New ToolStripControlHost(_MidiInfo)
+        infoHost.AutoSize = False
         ' Index 0 and 1 place the info box and a separator ahead of the designer buttons. Add
         ' appends after them.
-        ToolStrip1.Items.Insert(0, lsenInfo)
+        ToolStrip1.Items.Insert(0, infoHost)
 
 
         Dim w As New ToolStripSeparator
         ToolStrip1.Items.Insert(1, w)
 
-        Dim btnSensitive As New ToolStripControlHost(_TrackBar1)
-        btnSensitive.AutoSize = False
-        btnSensitive.Width = 170
+        Dim sensitiveHost As New ToolStripControlHost(_TrackBar1)
+        sensitiveHost.AutoSize = False
+        sensitiveHost.Width = 170
 
         Dim a As New ToolStripSeparator
         Dim rangeHost As New ToolStripControlHost(_MidiNumRange)
@@ -77,7 +77,7 @@ Public Class MidiView
         Dim b As New ToolStripSeparator
        
 
-        ToolStrip1.Items.Add(btnSensitive)
+        ToolStrip1.Items.Add(sensitiveHost)
         ToolStrip1.Items.Add(a)
         ToolStrip1.Items.Add(rangeHost)
         ToolStrip1.Items.Add(b)
@@ -87,20 +87,18 @@ Public Class MidiView
         _btnIniSetting.DisplayStyle = ToolStripItemDisplayStyle.Image
         ToolStrip1.Items.Add(_btnIniSetting)
 
-        Dim btnIniTab As New ToolStripControlHost(_InitTab)
+        Dim iniTabHost As New ToolStripControlHost(_InitTab)
 
         _InitTab.ParentControl = _btnIniSetting
         _InitTab._Conf = _Conf
 
-        _btnIniSetting.DropDownItems.Add(btnIniTab)
+        _btnIniSetting.DropDownItems.Add(iniTabHost)
         
         Dim c As New ToolStripSeparator
         ToolStrip1.Items.Add(c)
 
-        _PartListCollection = New ListPartCollection.CollectionClass.ListPartCollection
         Dim ser As New JalvaNex.Serial.Serialize
-        ' Replaces the collection created above. This deserialized object is what MultiThread
-        ' passes to the player.
+        ' This deserialized object is what MultiThread passes to the player.
         _PartListCollection = ser.DeSerialize(Of ListPartCollection.CollectionClass.ListPartCollection)(Application.StartupPath & "\ListPart.obj")
 
         '感度スライダー設定
@@ -224,7 +222,7 @@ Public Class MidiView
 
     'MultiThread用再生ルーチン
     Private Sub MultiThread(ByVal pParam As Object)
-        Dim w As Integer = pParam
+        Dim startTick As Integer = pParam
 
         With _mplay
             .PartListCollection = _PartListCollection
@@ -232,7 +230,7 @@ Public Class MidiView
             .MiniMidiNum = MiniMidiNum
             .MaxiMidiNum = MaxiMidiNum
             .Tempo = Tempo
-            .StartTick = w
+            .StartTick = startTick
             .Play()
         End With
         ' Set only after Play returns. This is the single signal that playback has finished.
@@ -335,7 +333,6 @@ Public Class MidiView
     Private Sub chkRedNoteView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkRedNoteView.Click
 
 
-        btnRedNoteVisible.Image = My.Resources.NoteRed
         If chkRedNoteView.Checked = True Then
             btnRedNoteVisible.Image = My.Resources.NoteRed
         Else
@@ -409,9 +406,9 @@ Public Class MidiView
         MaxiMidiNum = MidiGridControl1.MaxiMidiNum
         MiniMidiNum = MidiGridControl1.MiniMidiNum
 
-        Dim mClass2 As New HummingMidi.HummingMidi
+        Dim humming As New HummingMidi.HummingMidi
 
-        With mClass2
+        With humming
             .MaxiMidiNum = MaxiMidiNum
             .MiniMidiNum = MiniMidiNum
             .PowerLimit = CInt(PowerLimit)
@@ -420,7 +417,7 @@ Public Class MidiView
             .CreateMidiFromCollection()
             .Close()
         End With
-        mClass2 = Nothing
+        humming = Nothing
     End Sub
 
 

@@ -84,9 +84,7 @@ Public Class PictureBoxMidi
     End Sub
     Private Sub MidiClose()
 
-        Dim rValue As Integer
-
-        rValue = midiOutClose(hMid)
+        midiOutClose(hMid)
 
     End Sub
     Private Sub NoteOn()
