@@ -194,7 +194,7 @@ Public Class PocketRecorderTests
         Assert.Equal("5", lConf.ReadXml("conf", "FF_RR_Sec"))
         Assert.Equal(22050, _Main._Hz)
         _Main.btnInit.ShowDropDown()
-        lInit.opt11050hz.Checked = True
+        lInit.opt11025hz.Checked = True
         lInit.txtFF_RR_Sec.Value = 3
         lInit.btnOK.PerformClick()
         Assert.Equal("11025", New JalvaNex.Xml.XmlIni With {.XmlPath = lConf.XmlPath}.ReadXml("conf", "Hz"))

@@ -29,7 +29,7 @@ Partial Class InitTab
         Me.opt16bit = New System.Windows.Forms.RadioButton
         Me.opt8bit = New System.Windows.Forms.RadioButton
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
-        Me.opt11050hz = New System.Windows.Forms.RadioButton
+        Me.opt11025hz = New System.Windows.Forms.RadioButton
         Me.opt22050hz = New System.Windows.Forms.RadioButton
         Me.opt44100hz = New System.Windows.Forms.RadioButton
         Me.TabMidi = New System.Windows.Forms.TabPage
@@ -143,7 +143,7 @@ Partial Class InitTab
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.opt11050hz)
+        Me.GroupBox1.Controls.Add(Me.opt11025hz)
         Me.GroupBox1.Controls.Add(Me.opt22050hz)
         Me.GroupBox1.Controls.Add(Me.opt44100hz)
         Me.GroupBox1.Location = New System.Drawing.Point(6, 7)
@@ -153,16 +153,16 @@ Partial Class InitTab
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "SampleRate"
         '
-        'opt11050hz
+        'opt11025hz
         '
-        Me.opt11050hz.AutoSize = True
-        Me.opt11050hz.Location = New System.Drawing.Point(181, 21)
-        Me.opt11050hz.Name = "opt11050hz"
-        Me.opt11050hz.Size = New System.Drawing.Size(64, 16)
-        Me.opt11050hz.TabIndex = 2
-        Me.opt11050hz.TabStop = True
-        Me.opt11050hz.Text = "11025hz"
-        Me.opt11050hz.UseVisualStyleBackColor = True
+        Me.opt11025hz.AutoSize = True
+        Me.opt11025hz.Location = New System.Drawing.Point(181, 21)
+        Me.opt11025hz.Name = "opt11025hz"
+        Me.opt11025hz.Size = New System.Drawing.Size(64, 16)
+        Me.opt11025hz.TabIndex = 2
+        Me.opt11025hz.TabStop = True
+        Me.opt11025hz.Text = "11025hz"
+        Me.opt11025hz.UseVisualStyleBackColor = True
         '
         'opt22050hz
         '
@@ -593,7 +593,7 @@ Partial Class InitTab
     Friend WithEvents TabRecorder As System.Windows.Forms.TabPage
     Friend WithEvents TabMidi As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents opt11050hz As System.Windows.Forms.RadioButton
+    Friend WithEvents opt11025hz As System.Windows.Forms.RadioButton
     Friend WithEvents opt22050hz As System.Windows.Forms.RadioButton
     Friend WithEvents opt44100hz As System.Windows.Forms.RadioButton
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox

@@ -39,7 +39,7 @@ Public Class InitTab
         ElseIf fMain._Hz = 22050 Then
             opt22050hz.Checked = True
         ElseIf fMain._Hz = 11025 Then
-            opt11050hz.Checked = True
+            opt11025hz.Checked = True
         End If
         If fMain._Bits = 8 Then
             opt8bit.Checked = True
@@ -70,7 +70,7 @@ Public Class InitTab
             fMain._Hz = 44100
         ElseIf opt22050hz.Checked Then
             fMain._Hz = 22050
-        ElseIf opt11050hz.Checked Then
+        ElseIf opt11025hz.Checked Then
             fMain._Hz = 11025
         End If
 
@@ -92,11 +92,11 @@ Public Class InitTab
         _Conf.WrtXml("PRec", "conf", "Hz", CStr(fMain._Hz))
         _Conf.WrtXml("PRec", "conf", "Bits", CStr(fMain._Bits))
         _Conf.WrtXml("PRec", "conf", "Tempo", CStr(fMain._Tempo))
-        _Conf.WrtXml("PRec", "conf", "PowerLimit", CStr(CType(fMain._PowerLimit, Integer)))
+        _Conf.WrtXml("PRec", "conf", "PowerLimit", CStr(fMain._PowerLimit))
         _Conf.WrtXml("PRec", "conf", "KeyCC", CStr(fMain._KeyCC))
 
         fMain._FF_RR_Sec = CShort(txtFF_RR_Sec.Value)
-        _Conf.WrtXml("PRec", "conf", "FF_RR_Sec", CStr(CType(fMain._FF_RR_Sec, Integer)))
+        _Conf.WrtXml("PRec", "conf", "FF_RR_Sec", CStr(fMain._FF_RR_Sec))
     End Sub
 
 

@@ -57,10 +57,10 @@ Public Class MciRecorder
         Dim ByteperSec As Integer
         Dim BlockAlign As Integer
 
-        Dim lngL As Long
-        Dim s1 As String
-        Dim G As String
-        Dim H As String
+        Dim lResult As Long
+        Dim lFormat As String
+        Dim lCommand As String
+        Dim lReturn As String
 
         ' Worked example for the defaults: 16 * 1 * 44100 / 8 = 88200 bytes per second, and 16 * 1
         ' / 8 = 2 bytes per block.
@@ -70,46 +70,46 @@ Public Class MciRecorder
 
         ' The MCI device reads these keywords as one command, so each value needs a trailing space
         ' before the next keyword.
-        s1 = "set file time format milliseconds channels " & Channels & " "   'with "channel 2" incorrect
-        s1 = s1 & "samplespersec " & SampleRate & " "
-        s1 = s1 & "bytespersec " & ByteperSec & " "
-        s1 = s1 & "alignment " & BlockAlign & " "
-        s1 = s1 & "bitspersample " & BitperSample
+        lFormat = "set file time format milliseconds channels " & Channels & " "   'with "channel 2" incorrect
+        lFormat = lFormat & "samplespersec " & SampleRate & " "
+        lFormat = lFormat & "bytespersec " & ByteperSec & " "
+        lFormat = lFormat & "alignment " & BlockAlign & " "
+        lFormat = lFormat & "bitspersample " & BitperSample
 
         ' The alias "file" is the name that every later command uses for this device, so all of
         ' them must use the same alias.
-        G = "open new type waveaudio alias file"
-        H = ""
+        lCommand = "open new type waveaudio alias file"
+        lReturn = ""
         'Open device
-        lngL = mciSendString(G, H, 0, 0)
+        lResult = mciSendString(lCommand, lReturn, 0, 0)
 
         'set wave format
-        H = ""
+        lReturn = ""
         ' The format must be set after the device is opened and before recording starts.
-        lngL = mciSendString(s1, H, 0, 0)
+        lResult = mciSendString(lFormat, lReturn, 0, 0)
 
         'Record
-        G = "record file"
-        H = ""
-        lngL = mciSendString(G, H, 0, 0)
+        lCommand = "record file"
+        lReturn = ""
+        lResult = mciSendString(lCommand, lReturn, 0, 0)
     End Sub
 
     Public Sub [Stop]()
         'Stops the recording, SaveFile and Close Device
 
-        Dim lngL As Long
-        Dim G, H As String
+        Dim lResult As Long
+        Dim lCommand, lReturn As String
         'Stops the recording process
-        G = "stop file"
-        H = ""
-        lngL = mciSendString(G, H, 0, 0)
+        lCommand = "stop file"
+        lReturn = ""
+        lResult = mciSendString(lCommand, lReturn, 0, 0)
         'Save file
-        H = "save file " & Chr(34) & _PathWaveFile & Chr(34)
-        G = ""
-        lngL = mciSendString(H, G, 0, 0)
+        lCommand = "save file " & Chr(34) & _PathWaveFile & Chr(34)
+        lReturn = ""
+        lResult = mciSendString(lCommand, lReturn, 0, 0)
         'Close Device
-        H = "close file"
-        G = ""
-        lngL = mciSendString(H, G, 0, 0)
+        lCommand = "close file"
+        lReturn = ""
+        lResult = mciSendString(lCommand, lReturn, 0, 0)
     End Sub
 End Class

@@ -28,14 +28,14 @@ Public Class MetoroTempo
         RaiseEvent ValueChanged(Me, e)
     End Sub
 
-    Private Sub NumericUpTempo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MetoroTempo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Value = fMain._Tempo
     End Sub
 
     ''' <summary>
     ''' The value is read again from fMain._Tempo each time the control is shown.
     ''' </summary>
-    Private Sub NumericUpTempo_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+    Private Sub MetoroTempo_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         Me.Value = fMain._Tempo
     End Sub
 End Class

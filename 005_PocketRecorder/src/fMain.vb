@@ -279,9 +279,9 @@ Partial Public Class fMain
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         '他プロセスからのMessage取得
         MyBase.WndProc(m)
-        ' &H312 is WM_HOTKEY. WParam carries the id of the hotkey that fired, so each Case must
-        ' match an id registered through mHotKeys.
-        If m.Msg = &H312 Then
+        ' WParam carries the id of the hotkey that fired, so each Case must match an id registered
+        ' through mHotKeys.
+        If m.Msg = mHotKeys.WM_HOTKEY Then
             Select Case m.WParam
                 Case mHotKeys.hotkeyID_PS
                     If btnPlay.Enabled Then btnPlay_Click(Me, Nothing)
@@ -396,28 +396,28 @@ Partial Public Class fMain
 
             'スライダの読み込み
             '再生ボリュームコントロール
-            Dim _VolumeSlid As ToolStripControlHost = New ToolStripControlHost(_Slider)
-            _VolumeSlid.Margin = New System.Windows.Forms.Padding(0)
-            btnVolumePlay.DropDown.Items.Add(_VolumeSlid)
+            Dim volumeHost As ToolStripControlHost = New ToolStripControlHost(_Slider)
+            volumeHost.Margin = New System.Windows.Forms.Padding(0)
+            btnVolumePlay.DropDown.Items.Add(volumeHost)
             btnVolumePlay.DropDown.AutoSize = True
 
             'メトロノームテンポコントロール
-            Dim _MetoroTempos As ToolStripControlHost = New ToolStripControlHost(_MetoroTempo)
-            btnMetoro.DropDown.Items.Add(_MetoroTempos)
+            Dim metoroTempoHost As ToolStripControlHost = New ToolStripControlHost(_MetoroTempo)
+            btnMetoro.DropDown.Items.Add(metoroTempoHost)
             btnMetoro.DropDown.AutoSize = True
 
             '初期設定用UserConの読み込み
             _InitTab.ParentControl = btnInit
             _InitTab._Conf = _Conf
-            Dim _InitT As ToolStripControlHost = New ToolStripControlHost(_InitTab)
-            btnInit.DropDown.Items.Add(_InitT)
+            Dim initTabHost As ToolStripControlHost = New ToolStripControlHost(_InitTab)
+            btnInit.DropDown.Items.Add(initTabHost)
             btnInit.DropDown.AutoSize = True
 
             _Slider.Value = _Conf.ReadXml("conf", "PlayVolume")
             _mediaPlayer.settings.volume = _Slider.Value
 
-            Dim _RecTimerConTrol As ToolStripControlHost = New ToolStripControlHost(_RecTimerStop)
-            btnTimer.DropDown.Items.Add(_RecTimerConTrol)
+            Dim recTimerHost As ToolStripControlHost = New ToolStripControlHost(_RecTimerStop)
+            btnTimer.DropDown.Items.Add(recTimerHost)
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "fMain_Load")
@@ -592,9 +592,9 @@ Partial Public Class fMain
         With SaveFileDialog1
             .FileName = ""
 
-            Dim _DirStr As String = _Conf.ReadXml("conf", "SaveFolder")
-            If System.IO.Directory.Exists(_DirStr) = True Then
-                .InitialDirectory = _DirStr
+            Dim sDir As String = _Conf.ReadXml("conf", "SaveFolder")
+            If System.IO.Directory.Exists(sDir) = True Then
+                .InitialDirectory = sDir
             Else
                 .InitialDirectory = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyMusic)
             End If
@@ -602,13 +602,13 @@ Partial Public Class fMain
 
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                 _SelectWavePath = .FileName
-                Dim _Ext As String = New FileInfo(.FileName).Extension
-                If _Ext = ".mp3" Then
+                Dim sExt As String = New FileInfo(.FileName).Extension
+                If sExt = ".mp3" Then
                     Dim sWaveFile As String = Application.StartupPath + _TempWavePath
                     ' The encoder is run from the application folder. Shell waits for it to exit
                     ' (True), so the existence check below runs only after encoding ends.
-                    Dim _commnad As String = Application.StartupPath & "\lame -h """ & sWaveFile & """ """ & .FileName & """"
-                    Shell(_commnad, AppWinStyle.Hide, True)
+                    Dim sCommand As String = Application.StartupPath & "\lame -h """ & sWaveFile & """ """ & .FileName & """"
+                    Shell(sCommand, AppWinStyle.Hide, True)
                     ' If no MP3 was produced, the recording is copied as a WAV with the same name
                     ' instead.
                     If System.IO.File.Exists(.FileName) = False Then
@@ -620,7 +620,7 @@ Partial Public Class fMain
                     ' saved file in _SelectWavePath.
                     DelTempFile()
                     _bSave = True
-                ElseIf _Ext = ".wav" Then
+                ElseIf sExt = ".wav" Then
                     System.IO.File.Copy(Application.StartupPath + _TempWavePath, .FileName, True)
                     DelTempFile()
                     _bSave = True
@@ -654,9 +654,9 @@ Partial Public Class fMain
         With OpenFileDialog1
             .FileName = ""
 
-            Dim _DirStr As String = _Conf.ReadXml("conf", "SaveFolder")
-            If System.IO.Directory.Exists(_DirStr) = True Then
-                .InitialDirectory = _DirStr
+            Dim sDir As String = _Conf.ReadXml("conf", "SaveFolder")
+            If System.IO.Directory.Exists(sDir) = True Then
+                .InitialDirectory = sDir
             Else
                 .InitialDirectory = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyMusic)
             End If
@@ -673,30 +673,30 @@ Partial Public Class fMain
     End Sub
 
     '録音秒数のカウントアップ
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerRec.Tick
+    Private Sub TimerRec_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerRec.Tick
         ' One tick per 1000 ms. For example, 3725 seconds gives 1 hour, 2 minutes and 5 seconds,
         ' shown as 01:02:05.
         _RecSec += 1
-        Dim _Hour As Short = 0
-        Dim _Minute As Short = 0
-        Dim _Rest As Short
-        Dim _Second As Short = 0
+        Dim iHour As Short = 0
+        Dim iMinute As Short = 0
+        Dim iRest As Short
+        Dim iSecond As Short = 0
         If _RecSec >= 3600 Then
-            _Hour = _RecSec \ 3600
-            _Rest = _RecSec Mod 3600
+            iHour = _RecSec \ 3600
+            iRest = _RecSec Mod 3600
         Else
-            _Rest = _RecSec
+            iRest = _RecSec
         End If
 
-        If _Rest >= 60 Then
-            _Minute = _Rest \ 60
-            _Second = _Rest Mod 60
+        If iRest >= 60 Then
+            iMinute = iRest \ 60
+            iSecond = iRest Mod 60
         Else
-            _Minute = 0
-            _Second = _Rest
+            iMinute = 0
+            iSecond = iRest
         End If
 
-        lblRecTime.Text = Format(_Hour, "00") & ":" & Format(_Minute, "00") & ":" & Format(_Second, "00")
+        lblRecTime.Text = Format(iHour, "00") & ":" & Format(iMinute, "00") & ":" & Format(iSecond, "00")
 
         If chkTimerOn.Checked = True Then
             '録音終了
@@ -935,8 +935,8 @@ Partial Public Class fMain
             IdleState()
             Return _CreateMid
         Catch ex As Exception
-            Dim sMyEx As New JalvaNex.ExceptionCus.MyException(, ex)
-            sMyEx = Nothing
+            Dim myEx As New JalvaNex.ExceptionCus.MyException(, ex)
+            myEx = Nothing
         Finally
             If HummingMidi IsNot Nothing Then HummingMidi.Close()
             HummingMidi = Nothing
@@ -952,7 +952,7 @@ Partial Public Class fMain
         ProgressBarSlim1.Value = e.Value
     End Sub
 
-    Private Sub btnMidiEditer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMidiViewer.Click
+    Private Sub btnMidiViewer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMidiViewer.Click
         ' Disabled while converting and while the modal viewer is open, so the handler cannot run
         ' twice.
         btnMidiViewer.Enabled = False
@@ -968,23 +968,23 @@ Partial Public Class fMain
 
     Sub ShowMidiViewer()
         'Midi画面
-        Dim _MidiView As New MidiViewer.MidiView
-        _MidiView.MaxiMidiNum = _MaxiMidiNum
-        _MidiView.MiniMidiNum = _MiniMidiNum
-        _MidiView.Tempo = _Tempo
-        _MidiView.SelectWavePath = _SelectWavePath
-        _MidiView.PowerLimit = _PowerLimit
-        _MidiView.ShowDialog()
+        Dim oMidiView As New MidiViewer.MidiView
+        oMidiView.MaxiMidiNum = _MaxiMidiNum
+        oMidiView.MiniMidiNum = _MiniMidiNum
+        oMidiView.Tempo = _Tempo
+        oMidiView.SelectWavePath = _SelectWavePath
+        oMidiView.PowerLimit = _PowerLimit
+        oMidiView.ShowDialog()
         ' Values changed in the viewer are kept in memory. Only PowerLimit is written to the
         ' config.
-        _PowerLimit = _MidiView.PowerLimit
-        _MaxiMidiNum = _MidiView.MaxiMidiNum
-        _MiniMidiNum = _MidiView.MiniMidiNum
+        _PowerLimit = oMidiView.PowerLimit
+        _MaxiMidiNum = oMidiView.MaxiMidiNum
+        _MiniMidiNum = oMidiView.MiniMidiNum
         If _Conf Is Nothing = False Then
             _Conf.WrtXml("PRec", "conf", "PowerLimit", _PowerLimit)
         End If
-        _MidiView.Close()
-        _MidiView = Nothing
+        oMidiView.Close()
+        oMidiView = Nothing
         System.GC.Collect()
         MemoryRelease.Release()
     End Sub
@@ -992,7 +992,7 @@ Partial Public Class fMain
     ''' <summary>
     ''' Saved at once, but the metronome interval is computed only when recording starts.
     ''' </summary>
-    Private Sub _NumericUd_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _MetoroTempo.ValueChanged
+    Private Sub _MetoroTempo_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _MetoroTempo.ValueChanged
         _Tempo = _MetoroTempo.Value
         _Conf.WrtXml("PRec", "conf", "Tempo", _Tempo)
     End Sub
