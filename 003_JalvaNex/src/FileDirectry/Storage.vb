@@ -2,13 +2,13 @@ Imports System.IO
 Imports System.IO.IsolatedStorage
 Namespace FileDirectry
 Public Class Storage
-    Public Sub WrtStorage(ByVal pFileNmae As String, ByVal pValue As String)
+    Public Sub WrtStorage(ByVal pFileName As String, ByVal pValue As String)
         ' The store is per user and per application domain identity, so another assembly or domain
         ' sees a different set of files.
         Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
 
         ' ファイルサイズを指定しない場合(not reserve space)
-        Dim stream As New IsolatedStorageFileStream(pFileNmae, FileMode.Create, FileAccess.Write, isoFile)
+        Dim stream As New IsolatedStorageFileStream(pFileName, FileMode.Create, FileAccess.Write, isoFile)
 
         Dim writer As New StreamWriter(stream)
         ' Create empties an existing file, so no tail of a longer old value is left.
@@ -19,29 +19,27 @@ Public Class Storage
         stream.Close()
         isoFile.Dispose()
     End Sub
-    Public Function ReadStorage(ByVal pFileNmae As String) As String
+    Public Function ReadStorage(ByVal pFileName As String) As String
         Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
 
-        Dim returnVal As String
         Dim readStr As String = ""
 
         ' FileMode.Open, so a file that was never written throws instead of returning "".
-        Dim stream As New IsolatedStorageFileStream(pFileNmae, FileMode.Open, FileAccess.Read, isoFile)
+        Dim stream As New IsolatedStorageFileStream(pFileName, FileMode.Open, FileAccess.Read, isoFile)
         Dim reader As New StreamReader(stream)
 
         readStr = reader.ReadToEnd()
-        returnVal = readStr
 
         reader.Close()
         stream.Close()
         isoFile.Dispose()
 
-        Return returnVal
+        Return readStr
     End Function
-    Public Sub DeleteStorage(ByVal pFileNmae As String)
+    Public Sub DeleteStorage(ByVal pFileName As String)
         Dim isoFile As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForDomain()
         ' Deleting a file that does not exist throws.
-        isoFile.DeleteFile(pFileNmae)
+        isoFile.DeleteFile(pFileName)
         isoFile.Dispose()
     End Sub
 

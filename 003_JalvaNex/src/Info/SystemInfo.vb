@@ -10,22 +10,20 @@ Public Class SystemInfo
 
 		Dim mIPAddressInfo As System.Net.IPAddress
 		Dim mlngLoop As Short
-		Dim mDataItorator As System.Collections.IEnumerator
 		Dim mstrIPAddress() As String
-		Dim mIPAddressArray As System.Net.IPHostEntry
+		Dim mHostEntry As System.Net.IPHostEntry
 		Dim mstrDNSHostName As String
 
 		Try
 			' IsError is reset so that it reflects only this call.
 			IsError = False
 			mstrDNSHostName = System.Net.Dns.GetHostName
-			mIPAddressArray = System.Net.Dns.GetHostEntry(mstrDNSHostName)
-			mDataItorator = mIPAddressArray.AddressList.GetEnumerator
+			mHostEntry = System.Net.Dns.GetHostEntry(mstrDNSHostName)
 			' An empty address list gives a zero-length array.
-			ReDim mstrIPAddress(mIPAddressArray.AddressList.Length - 1)
+			ReDim mstrIPAddress(mHostEntry.AddressList.Length - 1)
 			mlngLoop = 0
 
-			For Each mIPAddressInfo In mIPAddressArray.AddressList
+			For Each mIPAddressInfo In mHostEntry.AddressList
 				mstrIPAddress.SetValue(mIPAddressInfo.ToString(), mlngLoop)
 				mlngLoop += 1
 			Next

@@ -323,12 +323,12 @@ Namespace Serial
         ''' ********************************************************************************
         Public Function SerializeByte(ByVal pClassData As Object) As Byte()
 
-            Dim bf As SoapFormatter = New SoapFormatter()
+            Dim sf As SoapFormatter = New SoapFormatter()
             Dim ret As Byte()
             Dim mst As IO.MemoryStream = New IO.MemoryStream()
 
             'シリアル化する
-            bf.Serialize(mst, pClassData)
+            sf.Serialize(mst, pClassData)
 
             ret = mst.ToArray()
 
@@ -347,12 +347,12 @@ Namespace Serial
         ''' <returns>指定されたクラスに変換されたデータ</returns>
         ''' ********************************************************************************
         Public Function DeSerializeByte(Of T)(ByVal pByteArray As Byte()) As T
-            Dim bf As SoapFormatter = New SoapFormatter()
+            Dim sf As SoapFormatter = New SoapFormatter()
             Dim ret As T
             Dim mst As IO.MemoryStream = New IO.MemoryStream(pByteArray)
 
             'デシリアライズする
-            ret = CType(bf.Deserialize(mst), T)
+            ret = CType(sf.Deserialize(mst), T)
 
             mst.Close()
 

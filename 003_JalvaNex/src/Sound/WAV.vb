@@ -82,7 +82,7 @@ Namespace Sound
             _wdb.SamplesPerSec = BitConverter.GetBytes(_wh.SamplesPerSec)
             _wdb.AvgBytesPerSec = BitConverter.GetBytes(_wh.AvgBytesPerSec)
             _wdb.BlockSize = BitConverter.GetBytes(_wh.BlockSize)
-            _wdb.BitPerSec = BitConverter.GetBytes(_wh.BitPerSec)
+            _wdb.BitsPerSample = BitConverter.GetBytes(_wh.BitsPerSample)
             _wdb.sData = System.Text.Encoding.Default.GetBytes(_wh.sData)
             _wdb.DataSize = BitConverter.GetBytes(_wh.DataSize)
 
@@ -111,7 +111,7 @@ Namespace Sound
                 .Write(_wdb.SamplesPerSec, i, _wdb.SamplesPerSec.Length)
                 .Write(_wdb.AvgBytesPerSec, i, _wdb.AvgBytesPerSec.Length)
                 .Write(_wdb.BlockSize, i, _wdb.BlockSize.Length)
-                .Write(_wdb.BitPerSec, i, _wdb.BitPerSec.Length)
+                .Write(_wdb.BitsPerSample, i, _wdb.BitsPerSample.Length)
                 .Write(_wdb.sData, i, _wdb.sData.Length)
                 .Write(_wdb.DataSize, i, _wdb.DataSize.Length)
             End With
@@ -174,7 +174,7 @@ Namespace Sound
                 .Read(dw.SamplesPerSec, i, dw.SamplesPerSec.Length)
                 .Read(dw.AvgBytesPerSec, i, dw.AvgBytesPerSec.Length)
                 .Read(dw.BlockSize, i, dw.BlockSize.Length)
-                .Read(dw.BitPerSec, i, dw.BitPerSec.Length)
+                .Read(dw.BitsPerSample, i, dw.BitsPerSample.Length)
                 ' The rest of a longer "fmt " chunk, and any chunk before "data", is skipped.
                 .Seek(BitConverter.ToInt32(dw.FmtSize, 0) - 16, IO.SeekOrigin.Current)
                 .Read(dw.sData, i, dw.sData.Length)
@@ -206,7 +206,7 @@ Namespace Sound
             w.SamplesPerSec = BitConverter.ToInt32(dw.SamplesPerSec, 0)
             w.AvgBytesPerSec = BitConverter.ToInt32(dw.AvgBytesPerSec, 0)
             w.BlockSize = BitConverter.ToInt16(dw.BlockSize, 0)
-            w.BitPerSec = BitConverter.ToInt16(dw.BitPerSec, 0)
+            w.BitsPerSample = BitConverter.ToInt16(dw.BitsPerSample, 0)
             w.sData = System.Text.Encoding.UTF8.GetString(dw.sData)
             w.DataSize = BitConverter.ToInt32(dw.DataSize, 0)
 
@@ -220,7 +220,7 @@ Namespace Sound
             i = 0
             Dim DataSize As Integer = 0
 
-            Select Case w.BitPerSec
+            Select Case w.BitsPerSample
                 Case 8
                     DataSize = CInt(w.DataSize - 1)
 
@@ -238,18 +238,18 @@ Namespace Sound
             'byte[]配列と配列の長さ
             Dim tary() As Byte
             tary = Nothing
-            Dim i4 As Integer
+            Dim byteCount As Integer
             Dim ptr As IntPtr
 
             'Byte[]の要素数
-            i4 = Runtime.InteropServices.Marshal.SizeOf(GetType(Byte)) * dw.Data.Length
+            byteCount = Runtime.InteropServices.Marshal.SizeOf(GetType(Byte)) * dw.Data.Length
             'com領域の確保
-            ptr = Runtime.InteropServices.Marshal.AllocHGlobal(i4)
+            ptr = Runtime.InteropServices.Marshal.AllocHGlobal(byteCount)
             'COM領域にByte[]をコピー
             Runtime.InteropServices.Marshal.Copy(dw.Data, 0, ptr, dw.Data.Length)
 
             ReDim pArray(DataSize)
-            If w.BitPerSec = 8 Then
+            If w.BitsPerSample = 8 Then
                 ' Each 8-bit sample widens to one Short, keeping its unsigned value of 0 to 255.
                 Array.Copy(dw.Data, pArray, pArray.Length)
             Else
@@ -281,11 +281,11 @@ Namespace Sound
             Public SamplesPerSec As Integer
             Public AvgBytesPerSec As Integer
             Public BlockSize As Short
-            Public BitPerSec As Short
+            Public BitsPerSample As Short
             Public sData As String
             Public DataSize As Integer
 
-            Public Sub SetFixValue(Optional ByVal pSamplesRate As Integer = 44100, Optional ByVal pBitRate As Short = 16, Optional ByVal pChannels As Short = 1)
+            Public Sub SetFixValue(Optional ByVal pSamplesRate As Integer = 44100, Optional ByVal pBitsPerSample As Short = 16, Optional ByVal pChannels As Short = 1)
                 Me.sRIFF = "RIFF"
                 Me.RiffSize = 0
                 Me.sWAVE = "WAVE"
@@ -296,7 +296,7 @@ Namespace Sound
                 Me.SamplesPerSec = pSamplesRate
                 Me.AvgBytesPerSec = 0
                 Me.BlockSize = 0
-                Me.BitPerSec = pBitRate
+                Me.BitsPerSample = pBitsPerSample
                 Me.sData = "data"
                 Me.DataSize = 0
             End Sub
@@ -304,13 +304,13 @@ Namespace Sound
             Public Sub SetVariable(ByVal pDataArrayLength As Integer)
                 '計算
                 '1 byte あたり 1 で
-                Me.AvgBytesPerSec = CInt(Me.Channels * Me.SamplesPerSec * Me.BitPerSec / 8)
+                Me.AvgBytesPerSec = CInt(Me.Channels * Me.SamplesPerSec * Me.BitsPerSample / 8)
 
 
-                If Me.BitPerSec = 16 Then
+                If Me.BitsPerSample = 16 Then
                     Me.BlockSize = CShort(2 * Me.Channels)
                     Me.DataSize = CInt(pDataArrayLength * 2)
-                ElseIf Me.BitPerSec = 8 Then
+                ElseIf Me.BitsPerSample = 8 Then
                     Me.BlockSize = CShort(1 * Me.Channels)
                     Me.DataSize = CInt(pDataArrayLength * 1)
                 End If
@@ -333,7 +333,7 @@ Namespace Sound
             Public SamplesPerSec() As Byte
             Public AvgBytesPerSec() As Byte
             Public BlockSize() As Byte
-            Public BitPerSec() As Byte
+            Public BitsPerSample() As Byte
             Public sData() As Byte
             Public DataSize() As Byte
             Public Data() As Byte
@@ -353,7 +353,7 @@ Namespace Sound
                 ReDim SamplesPerSec(3)
                 ReDim AvgBytesPerSec(3)
                 ReDim BlockSize(1)
-                ReDim BitPerSec(1)
+                ReDim BitsPerSample(1)
                 ReDim sData(3)
                 ReDim DataSize(3)
 
