@@ -8,22 +8,22 @@ Public Class MyException
 
     Public Sub New(ByVal message As String)
         MyBase.New(message)
-        Dim e As New MyExceptionUI(message)
-        e = Nothing
+        Dim ui As New MyExceptionUI(message)
+        ui = Nothing
     End Sub
 
     Public Sub New(Optional ByVal message As String = "", Optional ByVal e As System.Exception = Nothing)
         MyBase.New(message, e)
-        Dim ex As New MyExceptionUI(message, e)
-        ex = Nothing
+        Dim ui As New MyExceptionUI(message, e)
+        ui = Nothing
     End Sub
 
     Public Sub New(ByVal message As String, ByVal ExceptionCus_BaseXml As String, ByVal site As MyEnum.eSite, ByVal DataTableData As DataTable)
         MyBase.New(message)
 
         If site = MyEnum.eSite.Webservice Then
-            Dim e As New MyExceptionUI(message, ExceptionCus_BaseXml, site, DataTableData)
-            e = Nothing
+            Dim ui As New MyExceptionUI(message, ExceptionCus_BaseXml, site, DataTableData)
+            ui = Nothing
         End If
     End Sub
 

@@ -21,7 +21,7 @@ Namespace Web
         ''' Error code of the last FtpServerAction call. Values: 0 success, 1 connect failed, 5
         ''' empty list, 55 rename source missing, 999 runtime error.
         ''' </summary>
-        Private mblnFtpErrNo As Integer
+        Private mintFtpErrNo As Integer
 
 
 #Region "プロパティ"
@@ -83,10 +83,10 @@ Namespace Web
             End Property
             Public Property FtpErrNo() As Integer
                 Set(ByVal strName As Integer)
-                    mblnFtpErrNo = strName
+                    mintFtpErrNo = strName
                 End Set
                 Get
-                    Return mblnFtpErrNo
+                    Return mintFtpErrNo
                 End Get
             End Property
 #End Region
@@ -115,7 +115,7 @@ Namespace Web
                 Dim pFileName As String
                 Dim FtpFileInfo As FileInfo
                 ' Reset on every call, so FtpErrNo only reflects the latest run.
-                mblnFtpErrNo = 0
+                mintFtpErrNo = 0
                 Dim objCredential As BasicFtpLogon = New BasicFtpLogon(mFtpUid, mFtpPwd)
                 ' FtpClient インスタンスを生成
                 Me.FtpClient = New TKFP.Net.FtpClient(objCredential, mFtpServer, 21)
@@ -160,7 +160,7 @@ Namespace Web
                     mFtpLog.OK_Button.Enabled = True
                     Me.FtpClient.Close()
                     Me.FtpClient = Nothing
-                    mblnFtpErrNo = 1
+                    mintFtpErrNo = 1
                     Exit Sub
                 End If
 
@@ -173,13 +173,13 @@ Namespace Web
                 ' カレントディレクトリの設定
                 Me.CurrentDirectory = New DirectoryInfo(Me.FtpClient, mFtpDir)
                 If Me.FtpClient Is Nothing Then
-                    Me.mblnFtpErrNo = 3
+                    Me.mintFtpErrNo = 3
                     Exit Sub
                 End If
 #End Region
 #Region "処置"
                 If mstrFtpFileName.Count = 0 Then
-                    mblnFtpErrNo = 5
+                    mintFtpErrNo = 5
                     MsgBox("System Error -- Sub FtpServerAction(ByVal pMode As eMode) mstrFtpFileName.Count = 0 ")
                     Exit Sub
                 End If
@@ -218,7 +218,7 @@ Namespace Web
                             If FtpFileInfo.Exists = True Then
                                 FtpFileInfo.ReName(FtpFileNameAfter.Item(intloop))
                             Else
-                                mblnFtpErrNo = 55
+                                mintFtpErrNo = 55
                                 Exit For
                             End If
                     End Select
@@ -232,7 +232,7 @@ Namespace Web
 #End Region
 #Region "終了処理"
                 If Me.FtpClient Is Nothing = True Then
-                    mblnFtpErrNo = 6
+                    mintFtpErrNo = 6
                     Exit Sub
                 End If
                 Me.FtpClient.Close()
@@ -259,7 +259,7 @@ L3:
                 mFtpLog.txtFtpLog.Refresh()
                 System.Windows.Forms.Application.DoEvents()
                 mFtpLog.OK_Button.Enabled = True
-                mblnFtpErrNo = 999
+                mintFtpErrNo = 999
             End Sub
 
             Private Sub FtpClient_MessageSend(ByVal sender As Object, ByVal e As MessageArgs)
