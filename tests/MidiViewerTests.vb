@@ -60,7 +60,11 @@ Public Class MidiViewerTests
     <Fact> Public Sub PlaysTheNotesThroughMidiOutAndStops()
         Dim lCursor As Integer = _View.MidiGridControl1.LineTimeBody.Left
         _View.btnPlay.PerformClick()
-        Pump(1500)
+        ' The cursor's timer runs on the thread pool, which Mono can be slow to grow.
+        For i As Integer = 1 To 50
+            Pump(100)
+            If _View.MidiGridControl1.LineTimeBody.Left > lCursor Then Exit For
+        Next
         Assert.True(_View.MidiGridControl1.LineTimeBody.Left > lCursor)
         WaitIdle()
         Dim lPlayed = _Parts.Where(Function(p) p.evpa < 200).ToList
