@@ -334,15 +334,7 @@ Public Class HummingMidi
         ms.Read(whb.AvgBytesPerSec, cntReadByte, whb.AvgBytesPerSec.Length)
         ms.Read(whb.BlockSize, cntReadByte, whb.BlockSize.Length)
         ms.Read(whb.BitsPerSample, cntReadByte, whb.BitsPerSample.Length)
-        ms.Seek(BitConverter.ToInt32(whb.FmtSize, 0) - 16, SeekOrigin.Current)
-        ms.Read(whb.sData, cntReadByte, whb.sData.Length)
-        ms.Read(whb.DataSize, cntReadByte, whb.DataSize.Length)
-        Do Until System.Text.Encoding.ASCII.GetString(whb.sData) = "data" OrElse ms.Position >= ms.Length
-            ' A chunk's size is padded to an even number of bytes.
-            ms.Seek((BitConverter.ToInt32(whb.DataSize, 0) + 1) And Not 1, SeekOrigin.Current)
-            ms.Read(whb.sData, cntReadByte, whb.sData.Length)
-            ms.Read(whb.DataSize, cntReadByte, whb.DataSize.Length)
-        Loop
+        JalvaNex.Sound.WaveReadWrite.SeekDataChunk(ms, whb.FmtSize, whb.sData, whb.DataSize)
         ' DataSize is clamped to the range 0 to the bytes actually left. For example, a header
         ' claiming 1,000,000 with 800,000 left gives 800,000, and wh.DataSize keeps that clamped
         ' count.

@@ -221,11 +221,9 @@ Public Class MyExceptionUI
         End If
         '
         ' Mono maps no drive letter, so on Unix the debug file goes to the temp folder instead.
-        If Environment.OSVersion.Platform = PlatformID.Unix Then
-            tmpFileObject.WriteFile(tmpMSG, System.IO.Path.Combine(System.IO.Path.GetTempPath, "HisK2Lib.MyExceptionUI.debug.txt"), System.IO.SeekOrigin.Begin, False)
-        Else
-            tmpFileObject.WriteFile(tmpMSG, "c:\HisK2Lib.MyExceptionUI.debug.txt", System.IO.SeekOrigin.Begin, False)
-        End If
+        Dim tmpPath As String = "c:\HisK2Lib.MyExceptionUI.debug.txt"
+        If Environment.OSVersion.Platform = PlatformID.Unix Then tmpPath = System.IO.Path.Combine(System.IO.Path.GetTempPath, "HisK2Lib.MyExceptionUI.debug.txt")
+        tmpFileObject.WriteFile(tmpMSG, tmpPath, System.IO.SeekOrigin.Begin, False)
         tmpFileObject = Nothing
 
     End Sub

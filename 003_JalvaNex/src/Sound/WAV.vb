@@ -175,17 +175,8 @@ Namespace Sound
                 .Read(dw.AvgBytesPerSec, i, dw.AvgBytesPerSec.Length)
                 .Read(dw.BlockSize, i, dw.BlockSize.Length)
                 .Read(dw.BitsPerSample, i, dw.BitsPerSample.Length)
-                ' The rest of a longer "fmt " chunk, and any chunk before "data", is skipped.
-                .Seek(BitConverter.ToInt32(dw.FmtSize, 0) - 16, IO.SeekOrigin.Current)
-                .Read(dw.sData, i, dw.sData.Length)
-                .Read(dw.DataSize, i, dw.DataSize.Length)
-                Do Until System.Text.Encoding.ASCII.GetString(dw.sData) = "data" OrElse .Position >= .Length
-                    ' A chunk's size is padded to an even number of bytes.
-                    .Seek((BitConverter.ToInt32(dw.DataSize, 0) + 1) And Not 1, IO.SeekOrigin.Current)
-                    .Read(dw.sData, i, dw.sData.Length)
-                    .Read(dw.DataSize, i, dw.DataSize.Length)
-                Loop
             End With
+            SeekDataChunk(ms, dw.FmtSize, dw.sData, dw.DataSize)
 
             Dim Size As Integer = BitConverter.ToInt32(dw.DataSize, 0)
             ReDim dw.Data(Size - 1)
@@ -269,6 +260,23 @@ Namespace Sound
             Return True
 
         End Function
+
+        ''' <summary>
+        ''' Skips the rest of a "fmt " chunk longer than 16 bytes and any chunk before "data", then
+        ''' leaves the stream at the samples, with pChunkId and pChunkSize holding the data chunk's
+        ''' header.
+        ''' </summary>
+        Public Shared Sub SeekDataChunk(ByVal pStream As IO.Stream, ByVal pFmtSize() As Byte, ByVal pChunkId() As Byte, ByVal pChunkSize() As Byte)
+            pStream.Seek(BitConverter.ToInt32(pFmtSize, 0) - 16, IO.SeekOrigin.Current)
+            pStream.Read(pChunkId, 0, pChunkId.Length)
+            pStream.Read(pChunkSize, 0, pChunkSize.Length)
+            Do Until System.Text.Encoding.ASCII.GetString(pChunkId) = "data" OrElse pStream.Position >= pStream.Length
+                ' A chunk's size is padded to an even number of bytes.
+                pStream.Seek((BitConverter.ToInt32(pChunkSize, 0) + 1) And Not 1, IO.SeekOrigin.Current)
+                pStream.Read(pChunkId, 0, pChunkId.Length)
+                pStream.Read(pChunkSize, 0, pChunkSize.Length)
+            Loop
+        End Sub
 
         Public Structure WaveHeader
             Public sRIFF As String      ' "RIFF"文字列

@@ -308,7 +308,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
-                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
+                            ParamLine = InsertSeparatorBeforeElse(ParamLine)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             ' Rows "a", "b", "c" give DataMaxOffset 2, so rows 0 and 1 get a
@@ -342,6 +342,15 @@ Public Structure StringTemplate
 
         Return ""
 
+    End Function
+
+    ''' <summary>
+    ''' A row's if block with an $else$ also gets the Separator before its last $else$.
+    ''' </summary>
+    Private Function InsertSeparatorBeforeElse(ByVal pParamLine As String) As String
+        Dim elseIndex As Integer = pParamLine.LastIndexOf("$else$")
+        If elseIndex > pParamLine.LastIndexOf("$if(") Then Return pParamLine.Insert(elseIndex, Separator)
+        Return pParamLine
     End Function
 
     Private Function SetAttribute_ListClass(ByVal pFuncType As eFuncType, ByVal pReceiveObjName As String, ByVal pReceiveObj As Object) As String
@@ -407,7 +416,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
-                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
+                            ParamLine = InsertSeparatorBeforeElse(ParamLine)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             rtObj = rtObj & ParamLine & Separator
@@ -518,7 +527,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
-                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
+                            ParamLine = InsertSeparatorBeforeElse(ParamLine)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             rtObj = rtObj & ParamLine & Separator
@@ -596,7 +605,7 @@ Public Structure StringTemplate
                         Dim ifIndex As Integer = ParamLine.LastIndexOf("$endif$")
                         If ifIndex > -1 Then
                             ParamLine = ParamLine.Insert(ifIndex, Separator)
-                            If ParamLine.LastIndexOf("$else$") > ParamLine.LastIndexOf("$if(") Then ParamLine = ParamLine.Insert(ParamLine.LastIndexOf("$else$"), Separator)
+                            ParamLine = InsertSeparatorBeforeElse(ParamLine)
                             rtObj = rtObj & ParamLine
                         ElseIf rowIndex <> DataMaxOffset Then
                             rtObj = rtObj & ParamLine & Separator
