@@ -56,6 +56,14 @@ Public Module Ui
         Loop
     End Sub
 
+    ''' <summary>Pumps in steps of 100 ms until pDone is true, for pSteps steps at most.</summary>
+    Public Sub PumpUntil(ByVal pDone As Func(Of Boolean), ByVal pSteps As Integer)
+        For i As Integer = 1 To pSteps
+            Pump(100)
+            If pDone() Then Exit For
+        Next
+    End Sub
+
     ''' <summary>
     ''' Runs pAction; the first modal window it opens (a MsgBox or a dialog) is handed to pAnswer.
     ''' Returns that window's text and message, or Nothing when none opened.

@@ -39,10 +39,7 @@ Public Class MidiViewerTests
     End Function
 
     Private Sub WaitIdle(Optional ByVal pView As MidiView = Nothing)
-        For i As Integer = 1 To 150
-            Pump(100)
-            If If(pView, _View).btnPlay.Enabled Then Exit For
-        Next
+        PumpUntil(Function() If(pView, _View).btnPlay.Enabled, 150)
     End Sub
 
     <Fact> Public Sub ShowsTheNotesOnTheirRowsAndColumnsWithTitleAndWindowConfig()
@@ -61,10 +58,7 @@ Public Class MidiViewerTests
         Dim lCursor As Integer = _View.MidiGridControl1.LineTimeBody.Left
         _View.btnPlay.PerformClick()
         ' The cursor's timer runs on the thread pool, which Mono can be slow to grow.
-        For i As Integer = 1 To 50
-            Pump(100)
-            If _View.MidiGridControl1.LineTimeBody.Left > lCursor Then Exit For
-        Next
+        PumpUntil(Function() _View.MidiGridControl1.LineTimeBody.Left > lCursor, 50)
         Assert.True(_View.MidiGridControl1.LineTimeBody.Left > lCursor)
         WaitIdle()
         Dim lPlayed = _Parts.Where(Function(p) p.evpa < 200).ToList
@@ -234,10 +228,7 @@ Public Class MidiViewerTests
         WaitIdle()
         Assert.True(_View.btnMidiEditer.Enabled)
         _View.btnMidiEditer.PerformClick()
-        For i As Integer = 1 To 30
-            If File.Exists(lOut) AndAlso File.ReadAllText(lOut) <> "" Then Exit For
-            Pump(100)
-        Next
+        PumpUntil(Function() File.Exists(lOut) AndAlso File.ReadAllText(lOut) <> "", 30)
         Assert.Equal(Path.Combine(StartupPath, "~temp.mid"), File.ReadAllText(lOut).Trim)
     End Sub
 End Class
