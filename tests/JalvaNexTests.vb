@@ -135,6 +135,9 @@ Public Class JalvaNexTests
         f.WriteFile(",c", InDir("x.csv"))
         Assert.Equal("a,b,c", f.ReadFile(InDir("x.csv")).Trim)
         Assert.Equal({"a", "b", "c"}, f.SetCsvArray(f.ReadFile(InDir("x.csv")).Trim).Cast(Of String))
+        File.WriteAllText(InDir("keep.txt"), "keep")
+        Quietly(Sub() f.WriteFile("x", InDir("keep.txt"), IO.SeekOrigin.Current))
+        Assert.Equal("keep", File.ReadAllText(InDir("keep.txt")))
         Dim lFiles As New ArrayList
         f.GetAllFiles(_Dir, "*.csv", lFiles)
         Assert.Equal(1, lFiles.Count)

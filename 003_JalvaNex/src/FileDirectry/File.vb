@@ -61,9 +61,10 @@ Public Class File
                         strMsg02 = strMsg01 & input
 
                     ' Only Begin and End are supported; SeekOrigin.Current throws here, after the
-                    ' opened file is closed.
+                    ' opened file is closed without writing through the StreamWriter, whose close
+                    ' would write the encoding's preamble over the old bytes.
                     Case Else
-                        strObj.Close()
+                        fsObj.Close()
                         Throw New JalvaNex.ExceptionCus.MyException("サポート対象外オプションです。")
                 End Select
 
